@@ -1,0 +1,44 @@
+Public NotInheritable Class SplashScreen1
+
+#Region "Methods"
+    Private Sub SplashScreen1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        _version.Text = Application.ProductVersion
+
+        Dim w1, h1, s1 As Integer
+
+        Dim w As Integer = Me.Width
+        s1 = Me.Height
+
+        ' h1 takes the screen width and w1 the screen height, the reverse of their names.
+        h1 = Screen.PrimaryScreen.Bounds.Width
+        w1 = Screen.PrimaryScreen.Bounds.Height
+
+        ' Screen-to-form ratios, e.g. a 1920-pixel screen over a 640-pixel form gives 3, tripling
+        ' the button width; products round back to Integer.
+        Dim WS As Double = CDbl(h1 / CDbl(w))
+        Dim hs As Double = CDbl(w1 / CDbl(s1))
+        With Me.PictureBox1
+            .Width *= WS
+            .Height *= hs
+        End With
+    End Sub
+
+    Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Me.Close()
+    End Sub
+
+    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseEnter
+        Me.PictureBox1.Image = My.Resources.Got_it_Hover
+    End Sub
+
+    Private Sub PictureBox1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseLeave
+        Me.PictureBox1.Image = My.Resources.Got_it_Normal
+    End Sub
+
+    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox1.Click
+        Me.Close()
+    End Sub
+
+#End Region
+
+End Class
