@@ -1,4 +1,4 @@
-Module ModEncrypt
+Public Module ModEncrypt
     Public Const MSGERR_ERROR = 1
     Public Const KEY_ALL_ACCESS = &H3F
     Public Const REG_DWORD As Long = 4

@@ -20,7 +20,7 @@ Imports System.Reflection
 Imports System.Runtime.InteropServices
 
 
-Module common_connection
+Public Module common_connection
 
     Private iniPath, sql_username, sql_password, sql_datasource_name, sql_type, installation_type, connection_string, Client_datasource_name As String
 

@@ -1,4 +1,4 @@
-Module errorHandler_classLib
+Public Module errorHandler_classLib
 
     ''' <summary>
     ''' Writes Error Message into Log File

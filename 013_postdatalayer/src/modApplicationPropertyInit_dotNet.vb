@@ -4,7 +4,7 @@ Imports System.Text
 Imports Microsoft.Win32
 Imports System.IO
 
-Module modApplicationPropertyInit_dotNet
+Public Module modApplicationPropertyInit_dotNet
 
     Public objAP As Object
     Private Declare Auto Function GetPrivateProfileString Lib "kernel32" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer

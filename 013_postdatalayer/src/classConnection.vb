@@ -28,7 +28,7 @@ Public Class classConnection
     ''' connection stays open. Without one, errors are logged, the connection is closed and Nothing
     ''' is returned.
     ''' </summary>
-    Friend Function GetValueFromTbl(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True, Optional ByRef trans As Object = Nothing, Optional ByVal commandTimeout As Integer = 30) As Object
+    Public Function GetValueFromTbl(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True, Optional ByRef trans As Object = Nothing, Optional ByVal commandTimeout As Integer = 30) As Object
         Dim Value As Object = Nothing
         Dim SQLCMD As Object
         Try
@@ -75,7 +75,7 @@ Public Class classConnection
     ''' <summary>
     ''' Unlike GetValueFromTbl, every failure is logged and rethrown, with or without a transaction.
     ''' </summary>
-    Friend Sub ExecuteQry(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True, Optional ByRef trans As Object = Nothing, Optional ByVal commandTimeout As Integer = 30)
+    Public Sub ExecuteQry(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True, Optional ByRef trans As Object = Nothing, Optional ByVal commandTimeout As Integer = 30)
         Try
             If SQLCONN.State = ConnectionState.[Closed] Then
                 SQLCONN.Open()
@@ -97,12 +97,12 @@ Public Class classConnection
         Catch ex As SqlClient.SqlException
             log.Warn(strQry)
             log.Error(ex.Message)
-            Main.WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", False)
+            WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", False)
             Throw ex
         Catch ex As Exception
             log.Warn(strQry)
             log.Error(ex.Message)
-            Main.WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", False)
+            WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", False)
             Throw ex
         End Try
     End Sub
@@ -111,7 +111,7 @@ Public Class classConnection
     ''' are read back by position starting at param.Count. With 3 inputs and 2 outputs, the outputs
     ''' are Parameters(3) and Parameters(4).
     ''' </summary>
-    Friend Sub ExecuteStoredProcedure(ByVal Spname As String, ByVal param As Dictionary(Of String, String), Optional ByRef output As Dictionary(Of String, String) = Nothing)
+    Public Sub ExecuteStoredProcedure(ByVal Spname As String, ByVal param As Dictionary(Of String, String), Optional ByRef output As Dictionary(Of String, String) = Nothing, Optional ByVal commandTimeout As Integer = 1000000)
         Try
             If SQLCONN.State = ConnectionState.[Closed] Then
                 SQLCONN.Open()
@@ -124,8 +124,8 @@ Public Class classConnection
                 SQLCMD = New SqlClient.SqlCommand()
                 SQLCMD.Connection = SQLCONN
             End If
-            ' This timeout is in seconds, so it is far longer than the 30 used elsewhere.
-            SQLCMD.CommandTimeout = 1000000
+            ' This timeout is in seconds; by default it is far longer than the 30 used elsewhere.
+            SQLCMD.CommandTimeout = commandTimeout
             SQLCMD.CommandType = CommandType.StoredProcedure
             SQLCMD.CommandText = Spname
             For Each kp As KeyValuePair(Of String, String) In param
@@ -157,10 +157,10 @@ Public Class classConnection
         Catch ex As SqlClient.SqlException
             log.Warn("Sp name" + Spname)
             log.Error(ex.Message)
-            Main.WriteErrorLog(ex.Message, True, "dotnet_clsconnection", "ExecuteStoredProcedure", False)
+            WriteErrorLog(ex.Message, True, "dotnet_clsconnection", "ExecuteStoredProcedure", False)
             Throw ex
         Catch ex As Exception
-            Main.WriteErrorLog(ex.Message, True, "dotnet_clsconnection", "ExecuteStoredProcedure", False)
+            WriteErrorLog(ex.Message, True, "dotnet_clsconnection", "ExecuteStoredProcedure", False)
 
 
             Throw ex
@@ -170,7 +170,7 @@ Public Class classConnection
     ''' Failures are logged and swallowed, and the connection is closed. It has no transaction and
     ''' uses the provider's default timeout.
     ''' </summary>
-    Friend Sub ExecuteQryUHE(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True)
+    Public Sub ExecuteQryUHE(ByVal strQry As String, Optional ByVal boolClosecon As Boolean = True)
         Try
             If SQLCONN.State = ConnectionState.[Closed] Then
                 SQLCONN.Open()
@@ -187,27 +187,27 @@ Public Class classConnection
             log.Warn(strQry)
             log.Error(ex.Message)
             SQLCONN.Close()
-            Main.WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", False)
+            WriteErrorLog(ex.Message, True, "ModCommon", "ExecuteQry", False)
         End Try
     End Sub
 
     ''' <summary>
     ''' The error is logged under the name GetDataTable.
     ''' </summary>
-    Friend Function GetDataView(ByVal strQry As String) As DataView
+    Public Function GetDataView(ByVal strQry As String) As DataView
         Try
             Return New DataView(GetDataTable(strQry))
         Catch ex As Exception
             GetDataView = Nothing
             If SQLCONN.state = ConnectionState.Open Then SQLCONN.Close()
-            Main.WriteErrorLog(ex.Message, True, "ModCommon", "GetDataTable", False)
+            WriteErrorLog(ex.Message, True, "ModCommon", "GetDataTable", False)
         End Try
     End Function
     ''' <summary>
     ''' The connection is left open after success. On failure the method returns Nothing and closes
     ''' the connection.
     ''' </summary>
-    Friend Function GetDataTable(ByVal strQry As String, Optional ByVal trans As Object = Nothing) As DataTable
+    Public Function GetDataTable(ByVal strQry As String, Optional ByVal trans As Object = Nothing) As DataTable
         Try
             Dim DataAdapter As Object
             Dim SQLCMD As Object
@@ -244,7 +244,7 @@ Public Class classConnection
     ''' This always uses SqlClient. The connection stays busy until the caller closes the returned
     ''' reader. On failure it returns Nothing and puts the message in errRes.
     ''' </summary>
-    Friend Function GetDatareader(ByVal strQry As String, Optional ByVal trans As Object = Nothing, Optional commandTimeout As Integer = 30, Optional ByRef errRes As String = "") As SqlClient.SqlDataReader
+    Public Function GetDatareader(ByVal strQry As String, Optional ByVal trans As Object = Nothing, Optional commandTimeout As Integer = 30, Optional ByRef errRes As String = "") As SqlClient.SqlDataReader
         Try
             If SQLCONN.State = ConnectionState.[Closed] Then
                 SQLCONN.Open()
@@ -285,7 +285,7 @@ Public Class classConnection
     ''' Every value is followed by a comma, so rows 5 and 7 give "5,7,". A DBNull gives an empty
     ''' entry, and no rows give "".
     ''' </summary>
-    Friend Function QryArrValues(ByVal Qry As String) As String
+    Public Function QryArrValues(ByVal Qry As String) As String
         QryArrValues = ""
         With GetDataTable(Qry)
             For i As Integer = 0 To .Rows.Count - 1
@@ -297,17 +297,17 @@ Public Class classConnection
     ''' The returned transaction must be passed as trans to later calls and ended with
     ''' CommitTransaction or RollbackTransaction before closeConnection.
     ''' </summary>
-    Friend Function BeginTransaction() As Object
+    Public Function BeginTransaction() As Object
         If SQLCONN.state = ConnectionState.Closed Then SQLCONN.open()
         Return SQLCONN.begintransaction
     End Function
     Function closeConnection() As Object
         If SQLCONN.state = ConnectionState.Open Then SQLCONN.close()
     End Function
-    Friend Sub CommitTransaction(ByRef TransactionObj As Object)
+    Public Sub CommitTransaction(ByRef TransactionObj As Object)
         TransactionObj.commit
     End Sub
-    Friend Sub RollbackTransaction(ByRef TransactionObj As Object)
+    Public Sub RollbackTransaction(ByRef TransactionObj As Object)
         TransactionObj.rollback()
     End Sub
     Function getCommand() As Object
@@ -321,7 +321,7 @@ Public Class classConnection
         Return cmd
     End Function
 
-    Friend Property DB() As String
+    Public Property DB() As String
         Set(vNewValue As String)
             ' Setting the same name again keeps the current connection. VB treats Nothing and ""
             ' as equal here, so constructing with "" never calls getConnection.
