@@ -1,16 +1,17 @@
-Public Module errorHandler_classLib
+Public Module ErrorHandler
 
     ''' <summary>
     ''' Writes Error Message into Log File
     ''' </summary>
     ''' <param name="Msg">Message to be Writtern to Log.</param>
     ''' <param name="isError">True for Class/Library function Message</param>
+    ''' <param name="logname">Log file name in the logs folder; "" writes to &lt;assembly&gt;_log.txt.</param>
     ''' <remarks></remarks>
-    Public Sub WriteErrorLog(ByVal Msg As String, Optional ByVal isError As Boolean = False, Optional ByVal Formname As String = "", Optional ByVal methodname As String = "", Optional ByVal stoprun As Boolean = False)
+    Public Sub WriteErrorLog(ByVal Msg As String, Optional ByVal isError As Boolean = False, Optional ByVal Formname As String = "", Optional ByVal methodname As String = "", Optional ByVal stoprun As Boolean = False, Optional ByVal logname As String = "")
         Try
             Dim assume As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
 
-            Dim logFile As String = System.AppDomain.CurrentDomain.BaseDirectory & "\logs\" & assume & "_log.txt"
+            Dim logFile As String = System.AppDomain.CurrentDomain.BaseDirectory & "\logs\" & If(logname = "", assume & "_log.txt", logname)
             Dim fInfo As IO.FileInfo = New IO.FileInfo(logFile)
             fInfo.Directory.Create() ' If the directory already exists, this method does nothing.
             Using strw As New IO.StreamWriter(IO.File.Open(logFile, IO.FileMode.Append, IO.FileAccess.Write))
