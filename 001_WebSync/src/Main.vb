@@ -61,6 +61,17 @@ Module Main
         Public Property version As String
     End Class
 
+    ''' <summary>
+    ''' Start of the connector, run by a scheduler: "WebSync.exe &lt;product&gt; &lt;mode&gt; …" runs one
+    ''' connector mode through clsInit.InitPoSConnector and ends with its code; with no arguments it
+    ''' runs one sync pass through f() for the ProductName of MainConfig.exe.config.
+    ''' </summary>
+    Sub Main(args As String())
+        InitApplicationPrep(If(args.Length > 0, args(0), ConfigurationManager.OpenMappedMachineConfiguration(New ConfigurationFileMap(My.Application.Info.DirectoryPath & "\MainConfig.exe.config")).AppSettings.Settings("ProductName").Value))
+        If args.Length > 0 Then Environment.Exit(New clsInit().InitPoSConnector(Environment.GetCommandLineArgs()).Key)
+        f()
+    End Sub
+
     Public Sub f()
         ' Fixes the thread culture so number and date formatting and parsing do not depend on the
         ' machine locale.

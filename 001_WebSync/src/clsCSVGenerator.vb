@@ -25,7 +25,6 @@ Public Class clsCSVGenerator
                 Using csvData As New CsvWriter(writer)
                     ' Fields are split by "?", so readers must use the same delimiter.
                     csvData.Configuration.Delimiter = "?"
-                    csvData.Configuration.Encoding = Encoding.UTF8
                     csvData.Configuration.QuoteAllFields = True
                     ' Disposes the caller's reader, so it cannot be read again after export.
                     Using dtSource

@@ -34,11 +34,10 @@ Public Class clsZip
 
             Dim fs As FileStream = New FileStream(ZipFile, FileMode.Open, FileAccess.Read)
             Dim chunkNos, chunkLen As Integer
-            ' The quotient is rounded when stored as Integer. For 2500 bytes and a length of 1000,
-            ' 2.5 rounds to 2 chunks of 1250 bytes each.
-            chunkNos = Math.Ceiling(CDbl(fs.Length)) / length
-            ' A file shorter than about half of length rounds to 0 and is written as a single
-            ' part.
+            ' The quotient is rounded up, so no chunk is longer than length. For 2500 bytes and a
+            ' length of 1000, that is 3 chunks of 834 bytes.
+            chunkNos = Math.Ceiling(CDbl(fs.Length) / length)
+            ' An empty file is still written as a single part.
             If chunkNos = 0 Then
                 chunkNos = 1
             End If

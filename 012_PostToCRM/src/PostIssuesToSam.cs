@@ -41,7 +41,9 @@ namespace PostToCRM
             block = 2,
             major = 3,
             minor = 4,
-            feature = 5
+            feature = 5,
+            critical = crash,
+            Error_Message = major
         };
         public enum priority
         {
@@ -49,7 +51,9 @@ namespace PostToCRM
             urgent = 2,
             high = 3,
             minor = 4,
-            normal = 5
+            normal = 5,
+            HIGH_Very = urgent,
+            low = normal
         };
         private post_data_layer.postDataLayer dc;
         static string orderNo { get; set; }
