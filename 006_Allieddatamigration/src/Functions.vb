@@ -41,6 +41,8 @@ Module Functions
     Public Function getlengthofcolumns()
         Try
             Dim start_length As Integer = 1
+            length_of_column.Clear()
+            dt_allied.Columns.Clear()
             For Each items In list_of_columns_product
                 ' Each key must hold an integer width, because processline passes it to CInt.
                 length_of_column.Add(read_Ini_Value(Application.StartupPath & "\allied_product.ini", "PRODUCT", items))
