@@ -13,8 +13,8 @@ Public Module ConnxClass
     ''' </summary>
     Public Sub ConnectToMIT(constring As String)
         strProvider = constring
-        con = New OleDbConnection(strProvider)
         Try
+            con = New OleDbConnection(strProvider)
             con.Open()
         Catch ex As Exception
             MsgBox("Could not load database!", MsgBoxStyle.Critical)
@@ -56,11 +56,11 @@ Public Module ConnxClass
             cmd.CommandType = CommandType.Text
 
             dr = cmd.ExecuteReader()
-            If Not dr Is Nothing Then
+            Using dr
                 Do While dr.Read
                     Return dr.Item(0).ToString()
                 Loop
-            End If
+            End Using
         Catch ex As Exception
             WriteLog("E", ex.Message, "ConnxClass", "GetValueFromTbl")
             MsgBox(ex.Message)
@@ -88,7 +88,7 @@ Public Module ConnxClass
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
-            WriteLog("clsConnection", "GetDataTable Function", ex.Message, "")
+            WriteLog("E", ex.Message, "clsConnection", "GetDataTable Function")
             End
             GetDataTable = Nothing
             Conn.Close()

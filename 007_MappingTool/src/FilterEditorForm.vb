@@ -222,7 +222,7 @@ Partial Public Class FilterEditorForm
     Private Sub UpdateBetween()
         'IF both texts are empty, RESET value
         'If one is filled, UPDATE value (note that this was probably caused by remove of one of the conditions as these are all linked  by AND)
-        If _txtFrom.Text.Length >= 0 AndAlso _txtTo.Text.Length >= 0 Then
+        If _txtFrom.Text.Length > 0 OrElse _txtTo.Text.Length > 0 Then
             Dim f As String = _txtFrom.Text
             Dim t As String = _txtTo.Text
             ' For From "1" and To "5", this gives "BETWEEN 1 AND 5".
@@ -231,6 +231,7 @@ Partial Public Class FilterEditorForm
             _isReset = False
         Else
             _isReset = True
+            criteria = String.Empty : _value.Text = String.Empty
         End If
     End Sub
     Private Sub UpdateSimple()

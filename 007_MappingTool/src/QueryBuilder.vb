@@ -209,7 +209,7 @@ Public Class QueryBuilder
                 End If
                 '   table 1 to table2 join done from schema
             Next
-        Else
+        ElseIf list.Count = 1 Then
             sb.AppendFormat( _
                 " {0} as {1}", _
                 OleDbSchema.GetFullTableName(list(list.Count - 1)), _
@@ -454,6 +454,7 @@ Public Class QueryBuilder
 
         If count = 0 OrElse QueryDesignerDialog._myschema Is Nothing Then
             _tableCount = 0
+            _selectStatement = String.Empty
             Return String.Empty
         Else
 
@@ -472,8 +473,8 @@ Public Class QueryBuilder
             If Top > 0 Then selectsb.AppendFormat("TOP {0} ", Top)
             selectsb.Append(vbCrLf & vbTab)
             selectsb.Append(BuildSelectClause(0))
-            selectsb.AppendFormat(vbCrLf & "FROM" & vbCrLf & vbTab & "{0}", _
-                BuildFromClause())
+            Dim from_clause As String = BuildFromClause()
+            If from_clause.Length > 0 Then selectsb.AppendFormat(vbCrLf & "FROM" & vbCrLf & vbTab & "{0}", from_clause)
 
             If GroupBy Then
                 Dim group_by_clause As String = BuildGroupByClause()
