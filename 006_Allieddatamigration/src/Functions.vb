@@ -58,7 +58,7 @@ Module Functions
                                  ByVal section As String, _
                                  ByVal key As String) As String
         Try
-            Dim sb As New StringBuilder()
+            Dim sb As New StringBuilder(255)
             ' Sets the buffer size passed to GetPrivateProfileString. Trim below removes the
             ' unused padding.
             sb.Append(Space(255))

@@ -215,7 +215,7 @@ Public Module common_connection
     Public Function readIniValue(ByVal iniPath As String, ByVal section As String, ByVal key As String) As String
 
         ' String builder to collect data returned by function.
-        Dim sb As StringBuilder = New StringBuilder()
+        Dim sb As StringBuilder = New StringBuilder(255)
         ' Provide string filler
         sb.Append(Space(255))
         ' Determine length of string returned by function

@@ -56,7 +56,7 @@ Public Module modApplicationPropertyInit_dotNet
 
     Private Function readIniValue(ByVal iniPath As String, ByVal section As String, ByVal key As String) As String
         ' String builder to collect data returned by function.
-        Dim sb As StringBuilder = New StringBuilder()
+        Dim sb As StringBuilder = New StringBuilder(255)
         ' Provide string filler
         sb.Append(Space(255))
         ' Determine length of string returned by function
