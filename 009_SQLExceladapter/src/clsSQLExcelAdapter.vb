@@ -33,7 +33,7 @@ Public Class clsSQLExcelAdapter
             If errorflg = True Then Return False
             Return True
         Catch ex As Exception
-            WriteLog(ex.Message, True, "clsSQLExcelAdapter", "ExportSQLtoExcel", False)
+            WriteErrorLog(ex.Message, True, "clsSQLExcelAdapter", "ExportSQLtoExcel", False)
             Return False
         End Try
     End Function
@@ -64,11 +64,11 @@ Public Class clsSQLExcelAdapter
             Return True
         Catch ex As Exception
             If ex.ToString.Contains("Attempted to read past the end of the stream") Then
-                WriteLog("System suspects that the excel template is not formatted properly. Please delete / remove empty rows and columns in the sheets and try again.", True, "clsSQLExcelAdapter", "ExportExceltoSQL", False)
+                WriteErrorLog("System suspects that the excel template is not formatted properly. Please delete / remove empty rows and columns in the sheets and try again.", True, "clsSQLExcelAdapter", "ExportExceltoSQL", False)
             ElseIf ex.ToString.Contains("Key not found") Then
-                WriteLog("The " & SheetName & " sheet is not available in the excel file. Kindly make sure that all sheets are available in the excel file and then proceed.", True, "clsSQLExcelAdapter", "ExportExceltoSQL", False)
+                WriteErrorLog("The " & SheetName & " sheet is not available in the excel file. Kindly make sure that all sheets are available in the excel file and then proceed.", True, "clsSQLExcelAdapter", "ExportExceltoSQL", False)
             Else
-                WriteLog(ex.Message, True, "clsSQLExcelAdapter", "ExportExceltoSQL", False)
+                WriteErrorLog(ex.Message, True, "clsSQLExcelAdapter", "ExportExceltoSQL", False)
             End If
             Return False
         End Try
@@ -104,7 +104,7 @@ Public Class clsSQLExcelAdapter
 
             createqry = "Create table " & tablename & " ( "
 
-            If lastCol <> 0 Then
+            If lastCol >= 0 Then
                 For d = 0 To lastCol
 
                     If Wrksht.Rows(0).Cells(d).Value Is Nothing Then
@@ -156,7 +156,7 @@ Public Class clsSQLExcelAdapter
             Next
             Return True
         Catch ex As Exception
-            WriteLog(ex.Message & " SheetName:" & Wrksht.Name & " ,RowNo:" & (Wrksht.Rows(c).Cells(d).RowIndex + 1) & ", ColumnNo:" & (Wrksht.Rows(c).Cells(d).ColumnIndex + 1) & ", value:" & Convert.ToString(Wrksht.Rows(c).Cells(d).Value), True, "classConnection", "convertExcelToSQL", False)
+            WriteErrorLog(ex.Message & " SheetName:" & Wrksht.Name & " ,RowNo:" & (Wrksht.Rows(c).Cells(d).RowIndex + 1) & ", ColumnNo:" & (Wrksht.Rows(c).Cells(d).ColumnIndex + 1) & ", value:" & Convert.ToString(Wrksht.Rows(c).Cells(d).Value), True, "classConnection", "convertExcelToSQL", False)
             Return False
         End Try
     End Function
