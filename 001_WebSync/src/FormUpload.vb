@@ -131,7 +131,6 @@ Public NotInheritable Class FormUpload
             objRequest.UserAgent = "http_requester/0.1"
             objRequest.Timeout = 100000
             objRequest.Method = "POST"
-            objRequest.Proxy = Nothing
             objRequest.ServicePoint.Expect100Continue = False
             objRequest.Headers.Add("X-User-Authentication-Token", api_token)
             objRequest.ContentType = "application/json"

@@ -465,8 +465,6 @@ Public Class clsUpload
             ' 100000 ms is 100 seconds.
             requestwebApi.Timeout = 100000
             requestwebApi.Method = method
-            ' No proxy is used, so the request goes straight to the host.
-            requestwebApi.Proxy = Nothing
             requestwebApi.ServicePoint.Expect100Continue = False
 
             requestwebApi.Headers.Add("X-User-Authentication-Token", api_auth_key)
@@ -655,7 +653,7 @@ Public Class clsUpload
                     For dbIndex = 0 To Main.dbList.Count - 1
                         ' The text search over the whole array only pre-filters; the exact name
                         ' match below decides. A database missing from syncTS gets timestamp 0.
-                        If objJsonArr.ToString().ToLower().Contains(Main.dbList(dbIndex).DBName.ToString().ToLower()) Then
+                        If objJsonArr.ToString().ToLower().Contains("""" & Main.dbList(dbIndex).DBName.ToString().ToLower() & """") Then
                             For timeStmp = 0 To objJsonArr.Count - 1
 
                                 If Main.dbList(dbIndex).DBName.ToString().ToLower() = objJsonArr(timeStmp).Item("name").ToString().ToLower() Then
