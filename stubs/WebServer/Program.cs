@@ -22,21 +22,27 @@ static class Program {
   const RegexOptions I = RegexOptions.IgnoreCase;
 
   static int Main(string[] args) {
-    var ports = new List<int>(); string data = null;
+    var ports = new List<int>(); string data = null; int parent = 0;
     for (int i = 0; i < args.Length; i++) {
       if (args[i] == "--port" && i + 1 < args.Length) ports.Insert(0, int.Parse(args[++i]));
       else if (args[i] == "--also" && i + 1 < args.Length) ports.Add(int.Parse(args[++i]));
       else if (args[i] == "--data" && i + 1 < args.Length) data = args[++i];
+      else if (args[i] == "--parent" && i + 1 < args.Length) parent = int.Parse(args[++i]);
       else { data = null; break; }
     }
-    if (data == null || ports.Count == 0) { Console.Error.WriteLine("usage: WebServer --port <n|0> --data <state folder> [--also 8778]"); return 2; }
+    if (data == null || ports.Count == 0) { Console.Error.WriteLine("usage: WebServer --port <n|0> --data <state folder> [--also 8778] [--parent pid]"); return 2; }
     State = Path.GetFullPath(data); Directory.CreateDirectory(State);
     var ls = ports.Select(p => new TcpListener(IPAddress.Loopback, p)).ToList();
     foreach (var l in ls) { l.Start(); Ports.Add(((IPEndPoint)l.LocalEndpoint).Port); }
     Console.WriteLine("listening " + string.Join(" ", ls.Select(l => "http://127.0.0.1:" + ((IPEndPoint)l.LocalEndpoint).Port)));
     Console.Out.Flush();
     foreach (var l in ls) new Thread(() => { while (true) { var c = l.AcceptTcpClient(); ThreadPool.QueueUserWorkItem(_ => Serve(c)); } }) { IsBackground = true }.Start();
-    Thread.Sleep(Timeout.Infinite); return 0;
+    while (parent == 0 || ProcessAlive(parent)) Thread.Sleep(1000); // ends with the process that started it
+    return 0;
+  }
+
+  static bool ProcessAlive(int pid) {
+    try { return !System.Diagnostics.Process.GetProcessById(pid).HasExited; } catch (ArgumentException) { return false; }
   }
 
   // ---------- HTTP/1.1 (one request per connection) ----------

@@ -25,7 +25,7 @@ Public NotInheritable Class WebStandIn
             End Using
         End If
         StateDir = Path.Combine(Path.GetTempPath(), "webstandin-" & Guid.NewGuid().ToString("N"))
-        Dim args As String = """" & dll & """ --port 0 --data """ & StateDir & """"
+        Dim args As String = """" & dll & """ --port 0 --data """ & StateDir & """ --parent " & Process.GetCurrentProcess().Id
         For Each p In alsoPorts
             args &= " --also " & p
         Next
