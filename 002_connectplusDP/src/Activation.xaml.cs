@@ -554,7 +554,7 @@ namespace connectplusDP {
             try {
                 log.Info("Chain Environment check");
                 Dictionary<string, int> hqVss = new Dictionary<string, int>();
-                hqVss = dc.hq_vss_install_st;
+                hqVss = dc.get_hq_vss_install_st();
                 bool isNT = false;
                 bool isHq = false;
                 bool isVss = false;

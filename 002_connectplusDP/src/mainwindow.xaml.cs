@@ -25,6 +25,7 @@ namespace connectplusDP
         private NotifyIcon MyNotifyIcon;
         public static PopUp PopUpWindow { get; set; }
         public static Activation activate { get; set; }
+        public static MainWindow obj { get; set; }
         private BackgroundWorker backgroundWorker1;
         System.Net.HttpListener httplistner;
         dashBoardDataLayer dc;
@@ -41,6 +42,7 @@ namespace connectplusDP
         /// </summary>
         public MainWindow()
         {
+            obj = this;
             try
             {
                 log.Info("Intiating MainWindow Form...");
