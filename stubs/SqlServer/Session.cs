@@ -218,7 +218,8 @@ partial class Session {
       case "exec" or "execute": ExecStmt(t, c); return;
       case "select": Select(t, c); return;
       case "with": Run(t, c, 0xC1); return;
-      case "insert": if (!t[1].Is("into")) t.Insert(1, new(K.Word, "INTO")); Run(t, c, 0xC3); return;
+      case "insert" when w1 == "bulk": InsertBulk(t); return;
+      case "insert": if (!t[1].Is("into")) t.Insert(1, new(K.Word, "INTO")); if (!OpenRowsetInsert(t, c)) Run(t, c, 0xC3); return;
       case "update": Run(t, c, 0xC5); return;
       case "delete": if (!t[1].Is("from")) t.Insert(1, new(K.Word, "FROM")); Run(t, c, 0xC4); return;
       case "create" or "drop" when w1 is "index" or "unique" or "view" or "nonclustered" or "clustered": Run(t, c, 0); return;
@@ -269,7 +270,7 @@ partial class Session {
   void Send(Result r, Rewriter rw, Ctx c) {
     var cols = r.names.Select((n, i) => (n, TypeFor(r.decls[i], r.rows.Select(x => x[i])))).ToList();
     var body = new TdsWriter(); body.ColMetadata(cols);
-    foreach (var row in r.rows) { body.U8(0xD1); for (int i = 0; i < cols.Count; i++) body.Value(cols[i].Item2, row[i]); }
+    foreach (var row in fmtOnly ? new() : r.rows) { body.U8(0xD1); for (int i = 0; i < cols.Count; i++) body.Value(cols[i].Item2, row[i]); }
     body.Out.WriteTo(c.W.Out); Done(c, 0xC1, r.rows.Count);
   }
   static SqlT TypeFor(string decl, IEnumerable<object> values) {

@@ -164,7 +164,8 @@ partial class Session {
       case "nocount": nocount = on; return;
       case "xact_abort": xactAbort = on; return;
       case "rowcount" when t.Count > 2 && t[2].T == "0": return;
-      case "fmtonly" or "implicit_transactions" or "parseonly" or "noexec" when !on: return;
+      case "fmtonly": fmtOnly = on; return;
+      case "implicit_transactions" or "parseonly" or "noexec" when !on: return;
       case "identity_insert" or "transaction" or "ansi_nulls" or "quoted_identifier" or "arithabort" or "ansi_warnings" or "ansi_padding" or "concat_null_yields_null"
         or "numeric_roundabort" or "dateformat" or "datefirst" or "language" or "deadlock_priority" or "lock_timeout" or "textsize" or "no_browsetable"
         or "statistics" or "ansi_null_dflt_on" or "ansi_defaults" or "cursor_close_on_commit" or "context_info": return;
@@ -261,6 +262,7 @@ partial class Session {
     var parts = name.Split('.').Select(p => p.Trim().Trim('[', ']', '"')).ToList(); var proc = parts[^1];
     List<Decl> decls; string body;
     if (proc.Equals("sp_spaceused", OIC) && args.Count(a => a.Name != "@updateusage") == 0) { SpaceUsed(parts.Count >= 3 ? parts[0] : Db, c); return 0; }
+    if (proc.Equals("sp_tablecollations_100", OIC) && args.Count == 1) { TableCollations(Values.Text(args[0].Value), c); return 0; }
     if (proc.Equals("sp_executesql", OIC)) {
       if (args.Count == 0) throw new SqlError(201, "Procedure or function 'sp_executesql' expects parameter '@statement', which was not supplied.");
       body = Values.Text(args[0].Value); var d = args.Count > 1 ? Values.Text(args[1].Value) : null;

@@ -114,6 +114,7 @@ class Tds {
           case 1: ses.RunBatch(Encoding.Unicode.GetString(d, Skip(d), d.Length - Skip(d)), w); break;
           case 3: ses.RunRpc(new TdsReader(d, Skip(d)), w); break;
           case 14: ses.Transaction(new TdsReader(d, Skip(d)), w); break;
+          case 7: ses.BulkLoad(new TdsReader(d, 0), w); break;
           case 6: w.Done(0xFD, 0x20, 0, 0); break;
           default: return;
         }
@@ -161,6 +162,11 @@ class TdsReader {
   public ulong U64() { Pos += 8; return BitConverter.ToUInt64(d, Pos - 8); }
   public byte[] Bytes(int n) { Pos += n; return d.AsSpan(Pos - n, n).ToArray(); }
   public string BStr() => Encoding.Unicode.GetString(Bytes(U8() * 2));
+  // A value of a bulk load ROW, which has the form of an RPC parameter's value after the column's TYPE_INFO.
+  public object RowValue(byte[] typeInfo) {
+    var both = new TdsReader(typeInfo.Concat(d.AsSpan(Pos, Math.Min(d.Length - Pos, 65552)).ToArray()).ToArray(), 0);
+    var v = both.TypedValue().value; Pos += both.Pos - typeInfo.Length; return v;
+  }
 
   // TYPE_INFO followed by a value, as RPC parameters carry them. Returns the type (for an output parameter) and the value as the engine keeps it.
   public (SqlT type, object value) TypedValue() {
