@@ -183,7 +183,7 @@ Public Class DBIssueListener
             Catch ex As Exception
                 beginGettingIncomingRequests = False
                 ErrorLogger("beginGettingIncomingRequests proc:", ex.Message, "ADB_DBListener_log.txt")
-                ShowError(ex.Message, 0, ex.Message, True)
+                ShowError(ex.Message, 0, ex.Message, False)
             End Try
         Finally
             SaveADBXML()

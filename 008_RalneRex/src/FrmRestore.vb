@@ -47,10 +47,8 @@ Public Class FrmRestore
         ' and so the order of restores.
         For Each x In node_db.Item(0).ChildNodes
 
-            If DbNameList <> "" Then
-                DbNameList = DbNameList & ","
-            End If
             If Trim(x.InnerText) <> "" Then
+                If DbNameList <> "" Then DbNameList = DbNameList & ","
                 DbNameList = DbNameList & x.InnerText
             End If
         Next

@@ -353,8 +353,8 @@ Module ModCommon
             ' Quotes are doubled as T-SQL string literals require, because callers insert the
             ' result straight into query text. .Item(0) throws when there is no databases node.
             For Each childnode As System.Xml.XmlNode In config_xml.SelectNodes("/dbbackup/databases").Item(0).ChildNodes
-                If templist.Length > 0 Then templist &= ","
                 If Trim(childnode.InnerText) <> "" Then
+                    If templist.Length > 0 Then templist &= ","
                     templist &= "'" & childnode.InnerText.Replace("'", "''") & "'"
                 End If
 
@@ -1381,6 +1381,7 @@ moveon1:
             showInfo.Pinned = True
             Alerter.AutoClose = DefaultableBoolean.False
         Else
+            showInfo.Pinned = False
             Alerter.AutoClose = DefaultableBoolean.True
             Alerter.AutoCloseDelay = 5000
         End If
@@ -1944,18 +1945,18 @@ repeat:
             Dim strPath As String = AppPath
             ' The executable folder must be named BINN; otherwise ShowError ends the application.
             ' The data folder is then looked for beside it: "C:\APP\BINN" maps to
-            ' "C:\APP\DATABASE", or else to "C:\APP\DATA". Replace changes every "BINN" in the
-            ' upper-cased path.
-            If strPath.Substring(strPath.LastIndexOf("\") + 1).ToUpper <> "BINN" Then
+            ' "C:\APP\DATABASE", or else to "C:\APP\DATA". Path splits the folder names, so the
+            ' test holds on either path separator.
+            If IO.Path.GetFileName(strPath).ToUpper <> "BINN" Then
                 CautionLogger("CheckParentPath", "Invalid executing path : " & AppPath & vbCrLf & _
                      "This tool must be installed in the" & modApplicationPropertyInit_dotNet.objAP.pAPP_CompanyName & " base product application path")
                 ShowError("", 0, "Invalid executing path : " & AppPath & vbCrLf & _
                      "This tool must be installed in the" & modApplicationPropertyInit_dotNet.objAP.pAPP_CompanyName & " base product application path")
             End If
-            strPath = strPath.ToUpper
-            Dim strDBpath As String = strPath.Replace("BINN", "DATABASE")
+            strPath = IO.Path.GetDirectoryName(strPath)
+            Dim strDBpath As String = IO.Path.Combine(strPath, "DATABASE")
             If Not FileIO.FileSystem.DirectoryExists(strDBpath) Then
-                strDBpath = strPath.Replace("BINN", "DATA")
+                strDBpath = IO.Path.Combine(strPath, "DATA")
                 If Not FileIO.FileSystem.DirectoryExists(strDBpath) Then
                     CautionLogger("CheckParentPath", "Invalid executing path : " & AppPath & vbCrLf & _
                      "This tool must be installed in the" & modApplicationPropertyInit_dotNet.objAP.pAPP_CompanyName & " base product application path")

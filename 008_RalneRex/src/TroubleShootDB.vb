@@ -5,6 +5,17 @@ Public Class TroubleShootDB
     Private _dbId As Integer
     Private _compId As String
     Private bg As System.ComponentModel.BackgroundWorker
+    ''' <summary>
+    ''' The running FrmMain, taken on the UI thread that builds this form; doTheWork switches its
+    ''' timers through Invoke.
+    ''' </summary>
+    Private ReadOnly mainFrm As FrmMain = FrmMain
+
+    Private Sub setMainTimers(ByVal enabled As Boolean)
+        mainFrm.TmrFB.Enabled = enabled
+        mainFrm.TmrDB.Enabled = enabled
+        mainFrm.TmrDBCheck.Enabled = enabled
+    End Sub
 
     Public Sub New(ByVal dbName As String, Optional ByVal errorno As Integer = -1, Optional ByVal isSuspectPage As Boolean = False)
         'This call is required by the Windows Form Designer.
@@ -187,7 +198,7 @@ Public Class TroubleShootDB
     End Function
 
     Private Function isAuthorized() As Boolean
-        If frmLogin.ShowDialog() = Windows.Forms.DialogResult.Yes Then
+        If GetAuthorization() Then
             Return True
         Else
             Return False
@@ -205,9 +216,7 @@ Public Class TroubleShootDB
                 If dbList.Count > 0 Then
                     ' The main form's timers stay off for the whole list and are switched back on
                     ' in Finally.
-                    FrmMain.TmrFB.Enabled = False
-                    FrmMain.TmrDB.Enabled = False
-                    FrmMain.TmrDBCheck.Enabled = False
+                    mainFrm.Invoke(New Action(Of Boolean)(AddressOf setMainTimers), False)
 
                     For Each checkDbName In dbList
                         ModCommon.WriteLog("Checking the database " & checkDbName & " for issues..", False, "ADB_DBListener_log.txt")
@@ -249,9 +258,7 @@ Public Class TroubleShootDB
             ModCommon.WriteLog("doTheWork proc -" & ex.Message, False, "ADB_DBListener_log.txt")
         Finally
             ' Runs even when a check throws, so the main form's timers are never left disabled.
-            FrmMain.TmrFB.Enabled = True
-            FrmMain.TmrDB.Enabled = True
-            FrmMain.TmrDBCheck.Enabled = True
+            mainFrm.Invoke(New Action(Of Boolean)(AddressOf setMainTimers), True)
         End Try
     End Sub
 

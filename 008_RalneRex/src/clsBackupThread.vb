@@ -23,6 +23,20 @@ Public Class ClsBackupThread
     Private Delegate Sub NotifyMainWindow(ByVal ThreadIndex As Integer, ByVal Status As Integer)
     Private Delegate Sub ErrorNotifier(ByVal cmd As String, ByVal msg As String, ByVal no As Integer, ByVal dontDisableTriggers As Boolean)
 
+    ''' <summary>
+    ''' One thread's backup on its own master connection; it reports to the main form's StatusUpdate
+    ''' and ErrorNotifier.
+    ''' </summary>
+    Public Sub New(ByVal ThreadIndex As Integer, ByVal MainWindow As Form)
+        Dim main As FrmMain = MainWindow
+        m_ThreadIndex = ThreadIndex
+        m_MainWindow = MainWindow
+        m_NotifyMainWindow = AddressOf main.StatusUpdate
+        m_ErrorNotifier = AddressOf main.ErrorNotifier
+        SQLCONN = New SqlConnection(common_connection.getConnectionString("master", "VB.NET"))
+        sqlcmd = SQLCONN.CreateCommand()
+    End Sub
+
     Public Property status() As Boolean
         Get
             Return IsFinished

@@ -51,7 +51,7 @@ Public Class FrmMain
 
 
             ' The SQL service check is skipped in Immediate mode.
-            If Mode <> "Immediate" Then
+            If Mode <> "IMMEDIATE" Then
                 isSqlServiceRunning("ADB.log")
             End If
             ' End stops the process at once, so nothing later in startup runs.
@@ -951,7 +951,7 @@ Public Class FrmMain
 
 
                 ' A negative stored duration is used as its magnitude.
-                If LastFullBackupTime < 0 Then LastFullBackupTime = Math.Abs(LastFullBackupTime)
+                If LastFullBackupTime < 0 Then LastFullBackupTime = Math.Abs(Val(LastFullBackupTime))
                 If BackupType = "Full Backup" Then
                     ' The interval is the estimated minutes times 600 ms, so each tick stands for
                     ' 1% of the estimate. An estimate of 5 minutes gives 3000 ms, and 100 ticks
@@ -1865,7 +1865,7 @@ Public Class FrmMain
                     If msdbCon.GetValueFromTbl("select count(sts) from data_issue where error_desc like '%Database is about to exceed its Maximum Size%'", True) = 0 Then
                         msdbCon.ExecuteQry("insert into data_issue (error_desc,submitted_date,last_updated_date,sts,source,sysname,complaint_id) values ('" & str_srrror & "','" & Now.ToString("yyyy/MM/dd hh:mm:ss tt") & "','" & Now.ToString("yyyy/MM/dd hh:mm:ss tt") & "','" & "Processed" & "','" & "Check DB Size" & "','" & My.Computer.Name & "','" & custid & "')", True)
                     Else
-                        msdbCon.ExecuteQry("update data_issue set last_updated_date = '" & Now.ToString("yyyy/MM/dd hh:mm:ss tt") & "' , complaint_id = '" & custid & "'", True)
+                        msdbCon.ExecuteQry("update data_issue set last_updated_date = '" & Now.ToString("yyyy/MM/dd hh:mm:ss tt") & "' , complaint_id = '" & custid & "' where error_desc like '%Database is about to exceed its Maximum Size%'", True)
                     End If
                     If SqlVersion.ToString.Contains("2005") Then
                         objResolution = New Resolutions(False, "dbsize_sql2005")

@@ -152,8 +152,8 @@ Public Class frmlog
     Private Sub GrdLog_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles GrdLog.InitializeLayout
         Try
             Call FormatGridLayout(GrdLog, True, False, True)
-            GrdLog.DisplayLayout.Bands(0).Columns(0).Style = ColumnStyle.Date
-            GrdLog.DisplayLayout.Bands(0).Columns(0).Format = "dd/MM/yyyy"
+            GrdLog.DisplayLayout.Bands(0).Columns(1).Style = ColumnStyle.Date
+            GrdLog.DisplayLayout.Bands(0).Columns(1).Format = "dd/MM/yyyy"
             ' Column 3 is the primary path in the DataTable's order. The styling marks it as
             ' clickable.
             e.Layout.Bands(0).Columns(3).CellAppearance.ForeColor = Color.Blue

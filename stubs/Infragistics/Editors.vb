@@ -211,6 +211,9 @@ Namespace Infragistics.Win.UltraWinEditors
         Inherits DateTimePicker
         Implements ISupportInitialize
         Private _mask, _format As String, _provider As IFormatProvider
+        Public Sub New()
+            MyBase.Value = Date.Today
+        End Sub
         Public Shadows Property Value As Object
             Get
                 Return MyBase.Value

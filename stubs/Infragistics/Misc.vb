@@ -11,7 +11,7 @@ Namespace Infragistics.Win
         End Sub
         Public Property Value As AppearanceBase
             Get
-                If _a Is Nothing Then Value = New Appearance()
+                If _a Is Nothing Then Me.Value = New Appearance()
                 Return _a
             End Get
             Set(v As AppearanceBase)

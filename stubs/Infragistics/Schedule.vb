@@ -387,7 +387,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Event BeforeSelectedAppointmentsChange As EventHandler(Of BeforeSelectedAppointmentsEventArgs)
         Public Event CalendarInfoChanged As EventHandler(Of CalendarInfoChangedEventArgs)
         Friend Event Changed As EventHandler
-        Private _active As Day, _offset As TimeSpan, _duration As TimeSpan = TimeSpan.FromDays(1)
+        Private _active As Day = New Day(Date.Today), _offset As TimeSpan, _duration As TimeSpan = TimeSpan.FromDays(1)
         Public ReadOnly Property Owners As OwnersCollection
         Public ReadOnly Property VisibleOwners As VisibleOwnersCollection
         Public ReadOnly Property Appointments As AppointmentsCollection
