@@ -34,7 +34,7 @@ Public Class ExportTests
             Dim product As String = IO.Path.Combine(dir, "rpos7"), export As String = IO.Path.Combine(dir, "out"), home As String = IO.Path.Combine(dir, "home")
             IO.Directory.CreateDirectory(IO.Path.Combine(product, "MIT", "Source", "Original"))
             IO.Directory.CreateDirectory(export)
-            IO.File.Copy(IO.Path.Combine(RepoRoot(), "006_Allieddatamigration", "MIT", "Source", "Original", "Migration_Template_Retail_Pharmacy.xls"), IO.Path.Combine(product, "MIT", "Source", "Original", "Migration_Template_Retail_Pharmacy.xls"))
+            IO.File.Copy(IO.Path.Combine(TestSupport.Repo.Root(), "006_Allieddatamigration", "MIT", "Source", "Original", "Migration_Template_Retail_Pharmacy.xls"), IO.Path.Combine(product, "MIT", "Source", "Original", "Migration_Template_Retail_Pharmacy.xls"))
             ' HKCU\Software\EvveVo\RPOS7PATH, in the registry that Mono keeps under the child's HOME.
             Dim reg As String = IO.Path.Combine(home, ".mono", "registry", "CurrentUser", "software", "evvevo")
             IO.Directory.CreateDirectory(reg)
@@ -60,12 +60,4 @@ Public Class ExportTests
             End Using
         End Using
     End Sub
-
-    Private Shared Function RepoRoot() As String
-        Dim d As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until IO.Directory.Exists(IO.Path.Combine(d, "006_Allieddatamigration"))
-            d = IO.Path.GetDirectoryName(d.TrimEnd(IO.Path.DirectorySeparatorChar))
-        Loop
-        Return d
-    End Function
 End Class

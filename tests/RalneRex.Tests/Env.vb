@@ -46,11 +46,7 @@ Friend Module Env
     End Sub
 
     Friend Function ScriptPath() As String
-        Dim d = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(d, "008_RalneRex", "sql", "RalneRex.sql"))
-            d = Path.GetDirectoryName(d.TrimEnd(Path.DirectorySeparatorChar))
-        Loop
-        Return Path.Combine(d, "008_RalneRex", "sql", "RalneRex.sql")
+        Return Path.Combine(Repo.Root(), "008_RalneRex", "sql", "RalneRex.sql")
     End Function
 
     ' The saved settings of a configured install: daily full backups off, diff every 15 minutes, backups under Backups.

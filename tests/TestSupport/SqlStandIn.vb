@@ -18,18 +18,7 @@ Public NotInheritable Class SqlStandIn
     ''' another test's stand-in still holds it.
     ''' </summary>
     Public Sub New()
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(root, "stubs", "SqlServer", "SqlServer.csproj"))
-            root = root.TrimEnd(Path.DirectorySeparatorChar)
-            root = If(root = "", Nothing, Path.GetDirectoryName(root))
-            If String.IsNullOrEmpty(root) Then Throw New InvalidOperationException("stubs/SqlServer not found above " & AppDomain.CurrentDomain.BaseDirectory)
-        Loop
-        Dim dll As String = Path.Combine(root, "stubs", "SqlServer", "bin", "Debug", "SqlServer.dll")
-        If Not File.Exists(dll) Then
-            Using b = Process.Start(New ProcessStartInfo("dotnet", "build """ & Path.Combine(root, "stubs", "SqlServer", "SqlServer.csproj") & """ -v q") With {.UseShellExecute = False})
-                b.WaitForExit()
-            End Using
-        End If
+        Dim dll As String = Repo.StandInDll("SqlServer")
         DataFolder = Path.Combine(Path.GetTempPath(), "sqlstandin-" & Guid.NewGuid().ToString("N"))
         Dim args As String = """" & dll & """ --port 0 --need-browser --data """ & DataFolder & """ --parent " & Process.GetCurrentProcess().Id
         Dim until As Date = Date.Now.AddMinutes(10)

@@ -13,17 +13,7 @@ Public NotInheritable Class WebStandIn
 
     ''' <param name="alsoPorts">extra ports to listen on too, e.g. 8778 for 001's notice to the product window.</param>
     Public Sub New(ParamArray alsoPorts As Integer())
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(root, "stubs", "WebServer", "WebServer.csproj"))
-            root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
-            If root Is Nothing Then Throw New InvalidOperationException("stubs/WebServer not found above " & AppDomain.CurrentDomain.BaseDirectory)
-        Loop
-        Dim dll As String = Path.Combine(root, "stubs", "WebServer", "bin", "Debug", "WebServer.dll")
-        If Not File.Exists(dll) Then
-            Using b = Process.Start(New ProcessStartInfo("dotnet", "build """ & Path.Combine(root, "stubs", "WebServer", "WebServer.csproj") & """ -v q") With {.UseShellExecute = False})
-                b.WaitForExit()
-            End Using
-        End If
+        Dim dll As String = Repo.StandInDll("WebServer")
         StateDir = Path.Combine(Path.GetTempPath(), "webstandin-" & Guid.NewGuid().ToString("N"))
         Dim args As String = """" & dll & """ --port 0 --data """ & StateDir & """ --parent " & Process.GetCurrentProcess().Id
         For Each p In alsoPorts

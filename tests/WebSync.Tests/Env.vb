@@ -16,11 +16,7 @@ Friend Module Env
         Sql = New SqlStandIn()
         Web = New WebStandIn()
         Directory.CreateDirectory(Install)
-        Dim part = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(part, "001_WebSync", "localdata.ini"))
-            part = Path.GetDirectoryName(part.TrimEnd("/"c))
-        Loop
-        part = Path.Combine(part, "001_WebSync")
+        Dim part = Path.Combine(Repo.Root(), "001_WebSync")
         Dim script = File.ReadAllText(Path.Combine(part, "sql", "WebSync.sql"))
         For Each db In {"RPOS7", "RPOS7ACC"}
             File.WriteAllText(Path.Combine(Install, "script.sql"), script.Replace("RPOS7", db))
