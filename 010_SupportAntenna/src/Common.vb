@@ -38,6 +38,7 @@ Module Common
             Else
                 End
             End If
+            base_prod_name = cmdlinearg(1).Trim
             Apppath = Application.StartupPath
             SAMserverPath = getLocalData("GFTSERVER", "LOCAL")
             ' This check runs after InitApplicationPrep, so the COM object is already created when

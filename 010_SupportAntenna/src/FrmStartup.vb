@@ -288,10 +288,7 @@ Public Class FrmStartup
         Try
             ' The interval is read again on every tick, so a changed _RefreshInterval applies from
             ' the next cycle.
-            Timer1.Interval = ObjAntenna._RefreshInterval
-            If Timer1.Interval = 0 Then
-                Timer1.Interval = 300000
-            End If
+            Timer1.Interval = If(ObjAntenna._RefreshInterval > 0, ObjAntenna._RefreshInterval, 300000)
 
             If IsConnectionAvailable() Then
                 ShowStatus(True, True)
@@ -1049,7 +1046,7 @@ Public Class FrmStartup
 
                 For Each dr As DataRow In dt.Rows
                     If IsDBNull(dr.Item("PDS_DATA")) Then
-                        mySqlConn.ExecuteQry("update post_to_crm set ptc_status='F',ptc_remarks='Meta data missing' where ptc_id=" & dr.Item("ptc_id"))
+                        mySqlConn.ExecuteQry("update POST_DATA_TO_SERVER set PDS_STATUS='F',PDS_REMARKS='Meta data missing' where PDS_ID=" & dr.Item("PDS_ID"))
                     End If
 
                     Dim purupose As String = dr.Item("PDS_PURPOSE")

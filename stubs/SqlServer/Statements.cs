@@ -345,6 +345,7 @@ partial class Session {
     ["sys.schemas"] = "name nvarchar(128), schema_id int, principal_id int",
     ["sys.databases"] = "name nvarchar(128), database_id int, create_date datetime, compatibility_level tinyint, collation_name nvarchar(128), state tinyint, state_desc nvarchar(60), is_read_only bit, snapshot_isolation_state tinyint, snapshot_isolation_state_desc nvarchar(60), recovery_model tinyint, recovery_model_desc nvarchar(60), user_access tinyint, user_access_desc nvarchar(60)",
     ["sys.database_files"] = "file_id int, type tinyint, type_desc nvarchar(60), name nvarchar(128), physical_name nvarchar(260), state tinyint, state_desc nvarchar(60), size int",
+    ["sys.master_files"] = "database_id int, file_id int, type tinyint, type_desc nvarchar(60), name nvarchar(128), physical_name nvarchar(260), state tinyint, state_desc nvarchar(60), size int",
     ["sysdatabases"] = "name nvarchar(128), dbid smallint, crdate datetime, cmptlevel tinyint, filename nvarchar(260)",
     ["information_schema.tables"] = ColCols + ", TABLE_TYPE varchar(10)",
     ["information_schema.columns"] = ColCols + ", COLUMN_NAME nvarchar(128), ORDINAL_POSITION int, COLUMN_DEFAULT nvarchar(4000), IS_NULLABLE varchar(3), DATA_TYPE nvarchar(128), CHARACTER_MAXIMUM_LENGTH int, NUMERIC_PRECISION tinyint, NUMERIC_SCALE int",
@@ -372,6 +373,9 @@ partial class Session {
     switch (view) {
       case "sys.databases": return dbs.Select(d => { var (ua, st) = Server.Mode(d.name); return new object[] { d.name, d.id, d.created, 150, "SQL_Latin1_General_CP1_CI_AS", States.IndexOf(st), st, 0, 1, "ON", 3, "SIMPLE", Access.IndexOf(ua), ua }; });
       case "sys.database_files": return new[] { new object[] { 1, 0, "ROWS", db, me.path, 0, "ONLINE", (int)(new FileInfo(me.path).Length / 8192) } };
+      case "sys.master_files": // the data file and SQLite's write-ahead log, in 8 KB pages
+        return dbs.SelectMany(d => new[] { new object[] { d.id, 1, 0, "ROWS", d.name, d.path, 0, "ONLINE", (int)(new FileInfo(d.path).Length / 8192) },
+          new object[] { d.id, 2, 1, "LOG", d.name + "_log", d.path + "-wal", 0, "ONLINE", File.Exists(d.path + "-wal") ? (int)(new FileInfo(d.path + "-wal").Length / 8192) : 0 } });
       case "sysdatabases": return dbs.Select(d => new object[] { d.name, d.id, d.created, 150, d.path });
       case "sys.schemas": return new[] { new object[] { "dbo", 1, 1 }, new object[] { "INFORMATION_SCHEMA", 3, 3 }, new object[] { "sys", 4, 4 } };
       case "sys.types": return Types.Select(x => new object[] { x.name, x.id, x.uid, 4, x.len, x.prec, x.scale, 1, 0 });

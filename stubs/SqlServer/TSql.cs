@@ -48,6 +48,7 @@ static class TSql {
         int b = i++; while (i < n && (char.IsLetterOrDigit(s[i]) || s[i] == '_' || s[i] == '#' || s[i] == '$' || s[i] == '@')) i++;
         o.Add(c == '@' ? new(K.Var, s[b..i].ToLowerInvariant()) : new(K.Word, s[b..i])); continue;
       }
+      if (c == '\\' && (i + 1 >= n || !char.IsDigit(s[i + 1]))) { o.Add(new(K.Num, "0.00")); i++; continue; } // a currency sign alone is the money value 0.00
       if (i + 1 < n && new[] { "<=", ">=", "<>", "!=", "!<", "!>", "||" }.Contains(s.Substring(i, 2))) { o.Add(new(K.Sym, s.Substring(i, 2))); i += 2; continue; }
       o.Add(new(K.Sym, c.ToString())); i++;
     }
@@ -150,7 +151,7 @@ class Rewriter {
     "primary", "key", "references", "check", "unique", "constraint", "table", "create", "drop", "alter", "add", "if", "return", "except", "intersect" };
   static readonly HashSet<string> DateFns = new(StringComparer.OrdinalIgnoreCase) { "dateadd", "datediff", "datepart", "datename" };
   static readonly HashSet<string> Catalog = new(StringComparer.OrdinalIgnoreCase) {
-    "objects", "tables", "views", "procedures", "columns", "types", "databases", "schemas", "sysobjects", "sysdatabases", "syscolumns", "database_files" };
+    "objects", "tables", "views", "procedures", "columns", "types", "databases", "schemas", "sysobjects", "sysdatabases", "syscolumns", "database_files", "master_files" };
   // T-SQL functions whose SQLite name differs; the rest are SQLite's own or registered by Functions under their T-SQL name.
   public static readonly Dictionary<string, string> Renamed = new(StringComparer.OrdinalIgnoreCase) {
     ["isnull"] = "ifnull", ["scope_identity"] = "@@identity" };

@@ -1,0 +1,42 @@
+-- Tables that SupportAntenna's jobs read and write, in the database that DBName in localdata.ini names.
+CREATE DATABASE RPOS7;
+GO
+USE RPOS7;
+GO
+CREATE TABLE post_to_crm (
+    ptc_id INT IDENTITY(1,1) PRIMARY KEY,
+    ptc_purpose VARCHAR(100) NULL,
+    ptc_meta_data NVARCHAR(MAX) NULL,
+    ptc_attachment VARBINARY(MAX) NULL,
+    ptc_status CHAR(1) NOT NULL DEFAULT 'P',
+    ptc_remarks NVARCHAR(1000) NULL
+);
+CREATE TABLE SOLBENIA_patch_history (
+    GPH_ID INT IDENTITY(1,1) PRIMARY KEY,
+    GPH_VersionNo VARCHAR(50) NOT NULL,
+    GPH_downloadlink NVARCHAR(500) NULL,
+    GPH_releasenoteslink NVARCHAR(500) NULL,
+    GPH_status CHAR(1) NULL
+);
+CREATE TABLE POST_DATA_TO_SERVER (
+    PDS_ID INT IDENTITY(1,1) PRIMARY KEY,
+    PDS_PURPOSE VARCHAR(100) NULL,
+    PDS_DATA NVARCHAR(MAX) NULL,
+    PDS_URL NVARCHAR(500) NULL,
+    PDS_STATUS CHAR(1) NOT NULL DEFAULT 'P',
+    PDS_REMARKS NVARCHAR(1000) NULL
+);
+CREATE TABLE med_shop_mast (
+    msm_shop_code VARCHAR(20) NULL,
+    msm_customerid VARCHAR(20) NULL,
+    msm_rad_lic_no VARCHAR(50) NULL,
+    msm_prod_code VARCHAR(50) NULL,
+    msm_default INT NOT NULL DEFAULT 0,
+    MSM_WR_URL NVARCHAR(500) NULL
+);
+CREATE TABLE RSM_EMPLOYEE_MASTER (
+    REM_EMP_ID INT PRIMARY KEY,
+    REM_EMP_USERID VARCHAR(50) NULL,
+    REM_EMP_PASSWORD VARCHAR(100) NULL,
+    REM_FULLNAME NVARCHAR(100) NULL
+);
