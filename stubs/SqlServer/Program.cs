@@ -4,14 +4,15 @@ using System.Net.Sockets;
 using System.Text;
 class Program {
   static int Main(string[] args) {
-    int port = 1433, parent = 0; bool needBrowser = false; string data = Path.Combine(Directory.GetCurrentDirectory(), "data"); var scripts = new List<string>();
+    int port = 1433, parent = 0; bool needBrowser = false, noBrowser = false; string data = Path.Combine(Directory.GetCurrentDirectory(), "data"); var scripts = new List<string>();
     for (int i = 0; i < args.Length; i++) {
       if (args[i] == "--port") port = int.Parse(args[++i]);
       else if (args[i] == "--data") data = args[++i];
       else if (args[i] == "--script") scripts.Add(args[++i]);
       else if (args[i] == "--need-browser") needBrowser = true;
+      else if (args[i] == "--no-browser") noBrowser = true;
       else if (args[i] == "--parent") parent = int.Parse(args[++i]);
-      else { Console.Error.WriteLine("usage: SqlServer [--port 1433] [--data folder] [--script file.sql]... [--need-browser] [--parent pid]"); return 2; }
+      else { Console.Error.WriteLine("usage: SqlServer [--port 1433] [--data folder] [--script file.sql]... [--need-browser | --no-browser] [--parent pid]"); return 2; }
     }
     Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
     var server = new Server(Path.GetFullPath(data), port);
@@ -24,8 +25,8 @@ class Program {
       ses.Close();
     }
     var tcp = new TcpListener(IPAddress.Loopback, port); tcp.Start(); port = ((IPEndPoint)tcp.LocalEndpoint).Port;
-    bool browser = true;
-    try { var udp = new UdpClient(new IPEndPoint(IPAddress.Loopback, 1434)); new Thread(() => Browse(udp, port)) { IsBackground = true }.Start(); }
+    bool browser = !noBrowser;
+    if (browser) try { var udp = new UdpClient(new IPEndPoint(IPAddress.Loopback, 1434)); new Thread(() => Browse(udp, port)) { IsBackground = true }.Start(); }
     catch (SocketException) {
       browser = false; Console.Error.WriteLine("UDP 127.0.0.1:1434 is taken: instance names are not answered by this process");
       if (needBrowser) return 3;

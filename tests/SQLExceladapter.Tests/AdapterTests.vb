@@ -8,7 +8,7 @@ Imports Xunit
 ''' <summary>An RPOS7 install for the adapter: the SQL stand-in with the example's XLDB, localdata.ini pointed at it, HKCU\Software\Evvevo\RPOS7PATH.</summary>
 Public NotInheritable Class AdapterInstall
     Implements IDisposable
-    Public ReadOnly Sql As New SqlStandIn()
+    Public ReadOnly Sql As New SqlStandIn(False)
     Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "xladapter-" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()

@@ -15,12 +15,12 @@ Public NotInheritable Class SqlStandIn
 
     ''' <summary>
     ''' Only one stand-in at a time can answer instance names on UDP 1434, so this waits (up to 10 minutes) while
-    ''' another test's stand-in still holds it.
+    ''' another test's stand-in still holds it; a test that connects by 127.0.0.1,port passes needBrowser:=False.
     ''' </summary>
-    Public Sub New()
+    Public Sub New(Optional needBrowser As Boolean = True)
         Dim dll As String = Repo.StandInDll("SqlServer")
         DataFolder = Path.Combine(Path.GetTempPath(), "sqlstandin-" & Guid.NewGuid().ToString("N"))
-        Dim args As String = """" & dll & """ --port 0 --need-browser --data """ & DataFolder & """ --parent " & Process.GetCurrentProcess().Id
+        Dim args As String = """" & dll & """ --port 0 " & If(needBrowser, "--need-browser", "--no-browser") & " --data """ & DataFolder & """ --parent " & Process.GetCurrentProcess().Id
         Dim until As Date = Date.Now.AddMinutes(10)
         Do
             proc = Process.Start(New ProcessStartInfo("dotnet", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})

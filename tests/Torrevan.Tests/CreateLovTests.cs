@@ -14,7 +14,7 @@ using Xunit;
 // frmUpdate.CreateLOV against the SQL Server stand-in; modcommon.Con is 013's classConnection, set up as the programs start.
 public class CreateLovTests : IDisposable
 {
-    readonly SqlStandIn sql = new SqlStandIn();
+    readonly SqlStandIn sql = new SqlStandIn(needBrowser: false);
     readonly string dir = Path.Combine(Path.GetTempPath(), "torrevan_" + Guid.NewGuid().ToString("N"));
 
     public void Dispose() { sql.Dispose(); Directory.Delete(dir, true); }
