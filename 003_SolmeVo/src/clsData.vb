@@ -15,6 +15,7 @@ Public Class clsData
 
     Sub DB_CONNECT()
         ConString = GetConnString()
+        If DB_LIB IsNot Nothing Then DB_LIB.Disconnect()
         DB_LIB = Evvevo.Data.RayADO.GetSqlClientWrapper()
         DB_LIB.ConnectionString = ConString
         DB_LIB.Connect()

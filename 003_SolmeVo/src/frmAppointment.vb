@@ -1,4 +1,4 @@
-Imports RayDataLayer.clsData
+Imports SolmeVo.clsData
 Imports Infragistics.Win.UltraWinSchedule
 Public Class frmAppointment
 
@@ -200,14 +200,14 @@ Public Class frmAppointment
     End Sub
     Private Sub SelectWorkWeek(ByVal _date As Date)
         For i As Integer = 0 To 6
-            _date = _date.AddDays(-1)
-            If _date.DayOfWeek <> System.DayOfWeek.Monday Then
+            If _date.DayOfWeek = System.DayOfWeek.Monday Then
                 Exit For
             End If
+            _date = _date.AddDays(-1)
         Next
 
         UltraCalendarInfo1.SelectedDateRanges.Clear()
-        UltraCalendarInfo1.SelectedDateRanges.Add(_date, _date.AddDays(7))
+        UltraCalendarInfo1.SelectedDateRanges.Add(_date, _date.AddDays(4))
     End Sub
     Private Sub SelectActiveDay()
         UltraCalendarInfo1.SelectedDateRanges.Clear()

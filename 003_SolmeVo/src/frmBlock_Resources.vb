@@ -111,7 +111,7 @@ Public Class frmBlock_Resources
 
     Dim index As Long = 0
     With Customer_Appointment
-      If ._LAST_SELECTED_EMP_LISTINDEX > 0 Then
+      If ._LAST_SELECTED_EMP_LISTINDEX > 0 And type = "EMPLOYEE" Then
         For Each item In M_Customers_reader.Rows
           If item(valueMember) = ._LAST_SELECTED_EMP_LISTINDEX Then
             cmbRes_emp.SelectedIndex = index
@@ -158,7 +158,8 @@ Public Class frmBlock_Resources
         MsgBox("Please select Employee \ Resources first")
         Exit Sub
       End If
-      If db.Get_Value_From_Table("SELECT COUNT(*) FROM tbl_Res_Emp_Blk WHERE TREB_RS_EMP_ID='" & Res_Emp_ID & "' AND TREB_TYPE='" & type & "' AND ( '" & from_time & "' BETWEEN TREB_fromDate AND TREB_ToDate or '" & ToDate & "' BETWEEN TREB_fromDate AND TREB_ToDate)") <> 0 Then
+      If diff_Minutes <= 0 Then MsgBox("The To time must be after the From time") : Exit Sub
+      If db.Get_Value_From_Table("SELECT COUNT(*) FROM tbl_Res_Emp_Blk WHERE TREB_RS_EMP_ID='" & Res_Emp_ID & "' AND TREB_TYPE='" & type & "' AND ( '" & from_time & "' BETWEEN TREB_fromDate AND TREB_ToDate or '" & ToDate & "' BETWEEN TREB_fromDate AND TREB_ToDate or TREB_fromDate BETWEEN '" & from_time & "' AND '" & ToDate & "')") <> 0 Then
         MsgBox(UCase(type) & "  alreay blocked with selected time! please verify the From and To time")
         Exit Sub
       End If

@@ -22,7 +22,7 @@ Public Class frmTicket
         Load_items(0)
         Clear_Screen()
 
-        IsAlerts_Installed = IIf(db.Get_Value_From_Table("select isnull(msqm_tran_slno,0) from med_seq_mast where msqm_tran_type='ALERTINST'") <> 0, True, False)
+        IsAlerts_Installed = IIf(Val(db.Get_Value_From_Table("select isnull(msqm_tran_slno,0) from med_seq_mast where msqm_tran_type='ALERTINST'")) <> 0, True, False)
 
     End Sub
 
@@ -179,7 +179,7 @@ Public Class frmTicket
             .DisplayLayout.Bands(0).Columns("Price").Format = "##0.00"
             .DisplayLayout.Bands(0).Columns("Price").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
             .DisplayLayout.Bands(0).Columns("STime").Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DateTime
-            .DisplayLayout.Bands(0).Columns("STime").Format = "dd-MM-yy hh:mm"
+            .DisplayLayout.Bands(0).Columns("STime").Format = "dd-MM-yy HH:mm"
             .DisplayLayout.Bands(0).Columns("STime").CellAppearance.FontData.SizeInPoints = 8
             .DisplayLayout.Bands(0).Columns("Description").CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.EditAndSelectText
             .DisplayLayout.Bands(0).Columns("Employee").CellClickAction = Infragistics.Win.UltraWinGrid.CellClickAction.EditAndSelectText
@@ -502,6 +502,7 @@ Public Class frmTicket
             With tbl_Customer
                 Selected_Customer_Is = "MEMBER"
                 Me.lblName.Tag = Search_Filter._Return_Code
+                LoadMemberList()
                 Me.lblName.Text = .Rows(0)("CName").ToString
                 Me.lblDoorno.Text = .Rows(0)("Door").ToString
                 Me.lblStreet.Text = .Rows(0)("Street").ToString
@@ -510,7 +511,6 @@ Public Class frmTicket
                 Me.lblPhone.Text = Me.lblPhone.Text & IIf(Trim(Me.lblPhone.Text) <> "", ",", "") & .Rows(0)("mcm_phone1").ToString & ""
                 Me.lblPhone.Text = Me.lblPhone.Text & IIf(Trim(Me.lblPhone.Text) <> "", ",", "") & .Rows(0)("mcm_phone2").ToString & ""
                 Me.cboMember.ReadOnly = False
-                LoadMemberList()
                 If Selected_Customer_Is = "MEMBER" = False Then
                     Me.cboMember.Visible = False
                     Me.cboMembership.Visible = False
@@ -623,9 +623,9 @@ Public Class frmTicket
             End If
             Clear_Screen()
         Catch ex As Exception
+            db.Rollback_Tran()
             Clear_Screen()
             MsgBox(ex.Message)
-            db.Rollback_Tran()
         End Try
 
     End Sub
@@ -740,7 +740,7 @@ Public Class frmTicket
                 tblmemback = db.GET_TABLE("SELECT cast(abs(sum(amount)) as varchar(12))+(case when sum(amount)<0 then 'Dr' else ' Cr' end) balance  FROM RPOS7TRACDB..accofflinevoucher  Where companycode = 1 And divisioncode = 1 And ledgercode = " & intMemCode)
                 If tblmemback.Rows.Count > 0 Then
 
-                    netamount = Val(tblmemback.Rows(0)("balance") & "")
+                    netamount = Val(tblmemback.Rows(0)("balance") & "") * IIf(tblmemback.Rows(0)("balance").ToString.EndsWith("Dr"), -1, 1)
                     Me.lblBalance.Text = FormatNumber(netamount, 2)
                     Me.lblBalance.Visible = True
                     Me.lblbalcaption.Visible = True

@@ -39,6 +39,8 @@ static class Values {
     string s when double.TryParse(s.Trim(), NumberStyles.Float, Inv, out var d) => d,
     _ => throw Fail(v, to) };
   static readonly string[] Forms = { "yyyy-MM-dd HH:mm:ss.fff", "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd", "yyyyMMdd", "yyyy-MM-ddTHH:mm:ss.FFFFFFF", "yyyyMMdd HH:mm:ss", "yyyy-MM-dd HH:mm", "yyyy-MM-dd HH:mm:ss.FFFFFFF" };
+  static readonly Regex DateTextRx = new(@"^(\d{1,2}/\d{1,2}/\d{4}|\d{4}-\d{2}-\d{2})([ T]\d{1,2}:\d{2}(:\d{2}(\.\d+)?)?( ?[AP]M)?)?$", RegexOptions.IgnoreCase);
+  public static DateTime? TryDate(string s) { try { return CanonRx.IsMatch(s) || !DateTextRx.IsMatch(s) ? null : Date(s); } catch (SqlError) { return null; } }
   public static DateTime Date(object v, long style = 0) {
     if (v is long || v is double) return new DateTime(1900, 1, 1).AddDays(Double(v));
     var s = (v as string ?? throw Fail(v, "datetime")).Trim();

@@ -192,6 +192,8 @@ class Rewriter {
         if (r.StartsWith("@")) { o.Add(Variable(new(K.Var, r))); i = TSql.Match(t, i + 1); } else o.Add(new(K.Word, r));
         continue;
       }
+      // A date written as text beside a comparison is compared as that date, as T-SQL converts it to the datetime it meets.
+      if (x.K == K.Str && (Cmp(i > a ? t[i - 1] : default) || Cmp(i + 1 < b ? t[i + 1] : default) || i - 3 >= a && t[i - 1].Is("and") && t[i - 3].Is("between")) && Values.TryDate(x.T) is DateTime d) { o.Add(new(K.Str, Values.Canon(d))); continue; }
       o.Add(x);
     }
     o = Additive(o);
@@ -199,6 +201,7 @@ class Rewriter {
     return o;
   }
 
+  static bool Cmp(Tok x) => x.K == K.Sym && x.T is "=" or "<>" or "!=" or "<" or ">" or "<=" or ">=" || x.Is("between");
   Tok Variable(Tok x) {
     var name = x.T switch { "@@identity" or "@@rowcount" or "@@trancount" or "@@error" or "@@version" or "@@spid" or "@@servername" => "@__" + x.T[2..], _ => x.T };
     if (ses.TableVar(x.T)) return new(K.Quoted, x.T);
