@@ -158,7 +158,6 @@ Public Class frmBlock_Resources
         MsgBox("Please select Employee \ Resources first")
         Exit Sub
       End If
-      If diff_Minutes <= 0 Then MsgBox("The To time must be after the From time") : Exit Sub
       If db.Get_Value_From_Table("SELECT COUNT(*) FROM tbl_Res_Emp_Blk WHERE TREB_RS_EMP_ID='" & Res_Emp_ID & "' AND TREB_TYPE='" & type & "' AND ( '" & from_time & "' BETWEEN TREB_fromDate AND TREB_ToDate or '" & ToDate & "' BETWEEN TREB_fromDate AND TREB_ToDate or TREB_fromDate BETWEEN '" & from_time & "' AND '" & ToDate & "')") <> 0 Then
         MsgBox(UCase(type) & "  alreay blocked with selected time! please verify the From and To time")
         Exit Sub

@@ -1038,7 +1038,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     _filterFocused = False : View.Focus() : Return True
                 Case UltraGridAction.ToggleCheck
                     Dim c = ActiveCell
-                    If c Is Nothing OrElse Not CanEdit(c) Then Return False
+                    If c Is Nothing OrElse Not c.IsInEditMode OrElse Not CanEdit(c) Then Return False
                     c.Value = Toggle(c.Value) : Return True
             End Select
             Return False
@@ -1082,6 +1082,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim c = CellAt(e.RowIndex, e.ColumnIndex)
             If c Is Nothing Then Return
             If Not CanEdit(c) Then e.Cancel = True : Return
+            ' A check box column drawn over a text column is toggled by the click alone, never edited as text.
+            If c.Column.Style = ColumnStyle.CheckBox AndAlso Not TypeOf View.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then e.Cancel = True : Return
             c.Original = c.Value
             If c.Column.ValueList IsNot Nothing Then e.Cancel = True : ShowList(c)
         End Sub

@@ -896,6 +896,12 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private _first As Integer
         Friend Const OwnerWidth As Integer = 100, RowHeight As Integer = 40
         Public Property ColumnWidth As Integer = 60
+        ''' <summary>The width of an hour; 0 (as the designer sets it) means the default.</summary>
+        Private ReadOnly Property HourWidth As Integer
+            Get
+                Return If(ColumnWidth > 0, ColumnWidth, 60)
+            End Get
+        End Property
         Public Property MaximumOwnersInView As Integer
         Public Property OwnerGroupingStyle As TimelineViewOwnerGroupingStyle
         Public Property PrimaryInterval As New TimeInterval()
@@ -921,7 +927,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Return l
         End Function
         Protected Overrides Sub UpdateScroll()
-            AutoScrollMinSize = New Size(OwnerWidth + Hours().Count * ColumnWidth, 20 + OwnersInView().Count * RowHeight)
+            AutoScrollMinSize = New Size(OwnerWidth + Hours().Count * HourWidth, 20 + OwnersInView().Count * RowHeight)
         End Sub
         Public Function OwnerFromPoint(p As Point) As Owner
             Dim c = ToContent(p), owners = OwnersInView()
@@ -937,21 +943,21 @@ Namespace Infragistics.Win.UltraWinSchedule
             Dim g = e.Graphics, hrs = Hours(), owners = OwnersInView()
             g.TranslateTransform(AutoScrollPosition.X, AutoScrollPosition.Y)
             For i = 0 To hrs.Count - 1
-                TextRenderer.DrawText(g, hrs(i).ToString("ddd HH:mm"), Font, New Rectangle(OwnerWidth + i * ColumnWidth, 0, ColumnWidth, 20), ForeColor, TextFormatFlags.Left)
-                g.DrawLine(SystemPens.ControlLight, OwnerWidth + i * ColumnWidth, 0, OwnerWidth + i * ColumnWidth, 20 + owners.Count * RowHeight)
+                TextRenderer.DrawText(g, hrs(i).ToString("ddd HH:mm"), Font, New Rectangle(OwnerWidth + i * HourWidth, 0, HourWidth, 20), ForeColor, TextFormatFlags.Left)
+                g.DrawLine(SystemPens.ControlLight, OwnerWidth + i * HourWidth, 0, OwnerWidth + i * HourWidth, 20 + owners.Count * RowHeight)
             Next
             For r = 0 To owners.Count - 1
                 Dim y = 20 + r * RowHeight, o = owners(r)
                 TextRenderer.DrawText(g, If(o Is Nothing, "", o.Name), Font, New Rectangle(0, y, OwnerWidth, RowHeight), ForeColor, TextFormatFlags.VerticalCenter)
-                g.DrawLine(SystemPens.ControlDark, 0, y + RowHeight - 1, OwnerWidth + hrs.Count * ColumnWidth, y + RowHeight - 1)
+                g.DrawLine(SystemPens.ControlDark, 0, y + RowHeight - 1, OwnerWidth + hrs.Count * HourWidth, y + RowHeight - 1)
                 If hrs.Count = 0 Then Continue For
                 For Each a In OwnerAppointments(o, hrs(0), hrs(hrs.Count - 1).AddHours(1))
                     Dim x1 = -1, x2 = -1
                     For i = 0 To hrs.Count - 1
                         If a.Overlaps(hrs(i), hrs(i).AddHours(1)) Then
                             Dim s = Math.Max(0, (a.StartDateTime - hrs(i)).TotalMinutes), en = Math.Min(60, (a.EndDateTime - hrs(i)).TotalMinutes)
-                            If x1 < 0 Then x1 = OwnerWidth + i * ColumnWidth + CInt(s / 60 * ColumnWidth)
-                            x2 = OwnerWidth + i * ColumnWidth + CInt(en / 60 * ColumnWidth)
+                            If x1 < 0 Then x1 = OwnerWidth + i * HourWidth + CInt(s / 60 * HourWidth)
+                            x2 = OwnerWidth + i * HourWidth + CInt(en / 60 * HourWidth)
                         End If
                     Next
                     If x1 >= 0 Then DrawAppointment(g, a, New Rectangle(x1, y + 4, Math.Max(4, x2 - x1), RowHeight - 8), Font)
