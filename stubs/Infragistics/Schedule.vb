@@ -560,6 +560,22 @@ Namespace Infragistics.Win.UltraWinSchedule
             MyBase.OnResize(e) : UpdateScroll()
         End Sub
         ''' <summary>A point of the control in content coordinates.</summary>
+        Private _firstOwner As Integer
+        ''' <summary>The owner bands in view: one band for all when merged or there are no owners, else at most max (0: all) from the first in view.</summary>
+        Protected Function OwnerWindow(merged As Boolean, max As Integer) As List(Of Owner)
+            If merged Then Return New List(Of Owner) From {Nothing}
+            Dim all = CalendarInfo.VisibleOwners.ToList()
+            If all.Count = 0 Then Return New List(Of Owner) From {Nothing}
+            If max <= 0 Then max = all.Count
+            _firstOwner = Math.Max(0, Math.Min(_firstOwner, all.Count - max))
+            Return all.Skip(_firstOwner).Take(max).ToList()
+        End Function
+        ''' <summary>Makes a visible owner the first in view; False when it is not visible.</summary>
+        Protected Function ScrollToOwner(o As Owner) As Boolean
+            Dim i = CalendarInfo.VisibleOwners.ToList().IndexOf(o)
+            If i >= 0 Then _firstOwner = i
+            Return i >= 0
+        End Function
         Protected Function ToContent(p As Point) As Point
             Return New Point(p.X - AutoScrollPosition.X, p.Y - AutoScrollPosition.Y)
         End Function
@@ -794,7 +810,6 @@ Namespace Infragistics.Win.UltraWinSchedule
     ''' <summary>Week and month views: a grid of day cells listing each owner's appointments; a click selects the day.</summary>
     Public MustInherit Class UltraMonthViewSingleBase
         Inherits UltraScheduleControlBase
-        Private _first As Integer
         Public Property OwnerDisplayStyle As OwnerDisplayStyle
         Public Property MaximumOwnersInView As Integer
         Protected MustOverride Function ShownDays() As List(Of Date)
@@ -804,12 +819,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         End Function
         ''' <summary>The owner bands in view.</summary>
         Friend Function OwnersInView() As List(Of Owner)
-            If OwnerDisplayStyle = OwnerDisplayStyle.Merged Then Return New List(Of Owner) From {Nothing}
-            Dim all = CalendarInfo.VisibleOwners.ToList()
-            If all.Count = 0 Then Return New List(Of Owner) From {Nothing}
-            Dim max = If(MaximumOwnersInView > 0, MaximumOwnersInView, all.Count)
-            _first = Math.Max(0, Math.Min(_first, all.Count - max))
-            Return all.Skip(_first).Take(max).ToList()
+            Return OwnerWindow(OwnerDisplayStyle = OwnerDisplayStyle.Merged, MaximumOwnersInView)
         End Function
         Private Function Measure(ByRef bandW As Integer, ByRef cellW As Integer, ByRef cellH As Integer) As List(Of Owner)
             Dim owners = OwnersInView(), days = ShownDays()
@@ -826,8 +836,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Return OwnersInView().Contains(o)
         End Function
         Public Sub EnsureOwnerInView(o As Owner, scrollToFirst As Boolean)
-            Dim i = CalendarInfo.VisibleOwners.ToList().IndexOf(o)
-            If i >= 0 Then _first = i : Invalidate()
+            If ScrollToOwner(o) Then Invalidate()
         End Sub
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
             Dim bw, cw, ch As Integer, owners = Measure(bw, cw, ch), days = ShownDays()
@@ -893,7 +902,6 @@ Namespace Infragistics.Win.UltraWinSchedule
     ''' <summary>One row per owner along the hours of the shown days.</summary>
     Public Class UltraTimelineView
         Inherits UltraScheduleControlBase
-        Private _first As Integer
         Friend Const OwnerWidth As Integer = 100, RowHeight As Integer = 40
         Public Property ColumnWidth As Integer = 60
         ''' <summary>The width of an hour; 0 (as the designer sets it) means the default.</summary>
@@ -911,12 +919,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Get
         End Property
         Private Function OwnersInView() As List(Of Owner)
-            If OwnerGroupingStyleResolved = TimelineViewOwnerGroupingStyle.Merged Then Return New List(Of Owner) From {Nothing}
-            Dim all = CalendarInfo.VisibleOwners.ToList()
-            If all.Count = 0 Then Return New List(Of Owner) From {Nothing}
-            Dim max = If(MaximumOwnersInView > 0, MaximumOwnersInView, all.Count)
-            _first = Math.Max(0, Math.Min(_first, all.Count - max))
-            Return all.Skip(_first).Take(max).ToList()
+            Return OwnerWindow(OwnerGroupingStyleResolved = TimelineViewOwnerGroupingStyle.Merged, MaximumOwnersInView)
         End Function
         Private Function Hours() As List(Of Date)
             Dim l As New List(Of Date)
@@ -935,8 +938,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Return If(c.Y >= 20 AndAlso i < owners.Count, owners(i), Nothing)
         End Function
         Public Sub EnsureOwnerVisible(o As Owner, scrollToTop As Boolean, activate As Boolean)
-            Dim i = CalendarInfo.VisibleOwners.ToList().IndexOf(o)
-            If i >= 0 Then _first = i : UpdateScroll() : Invalidate()
+            If ScrollToOwner(o) Then UpdateScroll() : Invalidate()
         End Sub
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             MyBase.OnPaint(e)
