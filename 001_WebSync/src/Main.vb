@@ -67,8 +67,19 @@ Module Main
     ''' runs one sync pass through f() for the ProductName of MainConfig.exe.config.
     ''' </summary>
     Sub Main(args As String())
-        InitApplicationPrep(If(args.Length > 0, args(0), ConfigurationManager.OpenMappedMachineConfiguration(New ConfigurationFileMap(My.Application.Info.DirectoryPath & "\MainConfig.exe.config")).AppSettings.Settings("ProductName").Value))
-        If args.Length > 0 Then Environment.Exit(New clsInit().InitPoSConnector(Environment.GetCommandLineArgs()).Key)
+        Dim productName As String
+        If args.Length > 0 Then
+            productName = args(0)
+        Else
+            Dim configFile As String = My.Application.Info.DirectoryPath & "\MainConfig.exe.config"
+            Dim mainConfig As System.Configuration.Configuration = ConfigurationManager.OpenMappedMachineConfiguration(New ConfigurationFileMap(configFile))
+            productName = mainConfig.AppSettings.Settings("ProductName").Value
+        End If
+        InitApplicationPrep(productName)
+        If args.Length > 0 Then
+            Dim connector As New clsInit
+            Environment.Exit(connector.InitPoSConnector(Environment.GetCommandLineArgs()).Key)
+        End If
         f()
     End Sub
 

@@ -1,10 +1,11 @@
-' Stand-in for Evvevo.Data.RayADO, the maker's database wrapper: only what clsData calls, over System.Data.SqlClient.
+' Evvevo.Data.RayADO, this part's database wrapper in the namespace that clsData names: what clsData calls, over System.Data.SqlClient.
 Imports System.Data.SqlClient
 
 Namespace Global.Evvevo.Data
     Public Class RayADO
         Public Property ConnectionString As String
-        Private cn As SqlConnection, tx As SqlTransaction
+        Private cn As SqlConnection
+        Private tx As SqlTransaction
 
         Public Shared Function GetSqlClientWrapper() As RayADO
             Return New RayADO
@@ -45,11 +46,13 @@ Namespace Global.Evvevo.Data
         End Sub
 
         Public Sub CommitTransaction()
-            tx.Commit() : tx = Nothing
+            tx.Commit()
+            tx = Nothing
         End Sub
 
         Public Sub RollbackTransaction()
-            tx.Rollback() : tx = Nothing
+            tx.Rollback()
+            tx = Nothing
         End Sub
     End Class
 End Namespace

@@ -14,17 +14,19 @@ Friend Class classConnection
     Public Shared errflg As Boolean
     Public Shared errdesc As String
 
-    Public Sub New(db As String)
+    Public Sub New(ByVal db As String)
         MyBase.New(db)
     End Sub
 
     ''' <summary>013's ExecuteQry (which logs the failure), reporting it in errflg/errdesc instead of throwing.</summary>
-    Public Shadows Sub ExecuteQry(strQry As String, Optional boolClosecon As Boolean = True, Optional ByRef trans As Object = Nothing, Optional commandTimeout As Integer = 30)
-        errflg = False : errdesc = ""
+    Public Shadows Sub ExecuteQry(ByVal strQry As String, Optional boolClosecon As Boolean = True, Optional ByRef trans As Object = Nothing, Optional commandTimeout As Integer = 30)
+        errflg = False
+        errdesc = ""
         Try
             MyBase.ExecuteQry(strQry, boolClosecon, trans, commandTimeout)
         Catch ex As Exception
-            errflg = True : errdesc = ex.Message
+            errflg = True
+            errdesc = ex.Message
         End Try
     End Sub
 End Class

@@ -7,29 +7,29 @@ Imports Infragistics.Excel
 ''' or as delimited text (pCSVdelimiter, "," by default) when pExporttype is CSV or TXT; sets errorflg on failure; and closes.
 ''' </summary>
 Friend Class frmMain
-    Inherits Form
 
     Public Sub New()
-        Text = "SQL to Excel"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterScreen
-        ShowInTaskbar = False
-        ClientSize = New Drawing.Size(360, 60)
-        Controls.Add(New Label With {.Text = "Exporting to " & ExcelfileName, .Dock = DockStyle.Fill, .TextAlign = Drawing.ContentAlignment.MiddleCenter, .AutoEllipsis = True})
+        InitializeComponent()
+        lblExporting.Text = "Exporting to " & ExcelfileName
     End Sub
 
-    Private Sub frmMain_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub frmMain_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         Refresh()
         errorflg = False
         Try
-            Dim dt As New DataTable, err As String = ""
-            Using rd = conobj.GetDatareader(OrgQryStr, Nothing, 30000, err)
-                If rd Is Nothing Then Throw New Exception(err)
+            Dim dt As New DataTable
+            Dim err As String = ""
+            Using rd As IDataReader = conobj.GetDatareader(OrgQryStr, Nothing, 30000, err)
+                If rd Is Nothing Then
+                    Throw New Exception(err)
+                End If
                 dt.Load(rd)
             End Using
             Select Case UCase(Trim(ExportType))
-                Case "CSV", "TXT" : WriteText(dt)
-                Case Else : WriteExcel(dt)
+                Case "CSV", "TXT"
+                    WriteText(dt)
+                Case Else
+                    WriteExcel(dt)
             End Select
         Catch ex As Exception
             errorflg = True
@@ -40,8 +40,13 @@ Friend Class frmMain
         Close()
     End Sub
 
-    Private Sub WriteExcel(dt As DataTable)
-        Dim wb As New Workbook(If(LCase(IO.Path.GetExtension(ExcelfileName)) = ".xls", WorkbookFormat.Excel97To2003, WorkbookFormat.Excel2007))
+    Private Sub WriteExcel(ByVal dt As DataTable)
+        Dim wb As Workbook
+        If LCase(IO.Path.GetExtension(ExcelfileName)) = ".xls" Then
+            wb = New Workbook(WorkbookFormat.Excel97To2003)
+        Else
+            wb = New Workbook(WorkbookFormat.Excel2007)
+        End If
         Dim ws As Worksheet = wb.Worksheets.Add(ExcelSheetName)
         For c As Integer = 0 To dt.Columns.Count - 1
             ws.Rows(0).Cells(c).Value = dt.Columns(c).ColumnName
@@ -52,19 +57,29 @@ Friend Class frmMain
         wb.Save(ExcelfileName)
     End Sub
 
-    Private Sub WriteText(dt As DataTable)
-        Dim sep As String = If(delimiter = "", ",", delimiter)
+    Private Sub WriteText(ByVal dt As DataTable)
+        Dim sep As String = IIf(delimiter = "", ",", delimiter)
         Using sw As New IO.StreamWriter(ExcelfileName, False, System.Text.Encoding.UTF8)
-            sw.WriteLine(String.Join(sep, dt.Columns.Cast(Of DataColumn).Select(Function(c) Field(c.ColumnName, sep))))
+            Dim line As String = ""
+            For Each col As DataColumn In dt.Columns
+                line = line & IIf(col.Ordinal = 0, "", sep) & Field(col.ColumnName, sep)
+            Next
+            sw.WriteLine(line)
             For Each r As DataRow In dt.Rows
-                sw.WriteLine(String.Join(sep, r.ItemArray.Select(Function(v) Field(Convert.ToString(v), sep))))
+                line = ""
+                For Each col As DataColumn In dt.Columns
+                    line = line & IIf(col.Ordinal = 0, "", sep) & Field(Convert.ToString(r(col)), sep)
+                Next
+                sw.WriteLine(line)
             Next
         End Using
     End Sub
 
     ''' <summary>A value holding the delimiter, a quote or a line break goes in quotes, its quotes doubled.</summary>
-    Private Shared Function Field(s As String, sep As String) As String
-        If s.Contains(sep) OrElse s.Contains("""") OrElse s.Contains(vbLf) OrElse s.Contains(vbCr) Then Return """" & s.Replace("""", """""") & """"
+    Private Shared Function Field(ByVal s As String, ByVal sep As String) As String
+        If s.Contains(sep) Or s.Contains("""") Or s.Contains(vbLf) Or s.Contains(vbCr) Then
+            Return """" & s.Replace("""", """""") & """"
+        End If
         Return s
     End Function
 End Class

@@ -281,7 +281,27 @@ namespace PostToCRM
         /// </summary>
         public static string CreateMD5(string input)
         {
-            return new post_data_layer.MD5().DigestStrToHexStr(input);
+            // Use input string to calculate MD5 hash
+            using (System.Security.Cryptography.MD5 md5 = System.Security.Cryptography.MD5.Create())
+            {
+                // Convert the input string to a byte array and compute the hash.
+                byte[] inputBytes = System.Text.Encoding.ASCII.GetBytes(input);
+                byte[] hashBytes = md5.ComputeHash(inputBytes);
+
+                // Create a new Stringbuilder to collect the bytes
+                // and create a string.
+                StringBuilder sb = new StringBuilder();
+
+                // Loop through each byte of the hashed data 
+                // and format each one as a hexadecimal string.
+                for (int i = 0; i < hashBytes.Length; i++)
+                {
+                    sb.Append(hashBytes[i].ToString("X2"));
+                }
+
+                // Return the hexadecimal string.
+                return sb.ToString();
+            }
         }
 
     }

@@ -228,17 +228,11 @@ Namespace Infragistics.Win.Misc
         End Sub
     End Class
 
-    ''' <summary>Text overrides for the controls' built-in strings.</summary>
+    ''' <summary>Text overrides for the controls' built-in strings; the stand-in's controls show none of those strings.</summary>
     Public NotInheritable Class Resources
         Public Class ResourceCustomizer
-            Private ReadOnly _map As New Dictionary(Of String, String)
             Public Sub SetCustomizedString(name As String, value As String)
-                _map(name) = value
             End Sub
-            Public Function GetCustomizedString(name As String) As String
-                Dim v As String = Nothing
-                _map.TryGetValue(name, v) : Return v
-            End Function
         End Class
         Public Shared ReadOnly Property Customizer As New ResourceCustomizer()
     End Class

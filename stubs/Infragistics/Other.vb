@@ -166,7 +166,6 @@ End Namespace
 Namespace Infragistics.Win.UltraWinDataSource
     Public Class UltraDataBand
         Public Property AllowDelete As DefaultableBoolean
-        Public Property AllowAdd As DefaultableBoolean
     End Class
     Public Class UltraDataSource
         Inherits Component

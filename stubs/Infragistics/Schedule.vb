@@ -250,7 +250,6 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Property Description As String
         Public Property Tag As Object
         Public Property Selected As Boolean
-        Public Property AllDayEvent As Boolean
         Public Property Appearance As AppearanceBase = New Appearance()
         ''' <summary>The owner; Nothing (or the unassigned owner) leaves it unassigned.</summary>
         Public Property Owner As Owner
@@ -399,7 +398,6 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Property AllowAllDayEvents As Boolean = True
         Public Property FirstDayOfWeek As FirstDayOfWeek
         Public Property MinDate As Date = New Date(1900, 1, 1)
-        Public Property MaxDate As Date = New Date(2100, 12, 31)
         Public Sub New()
             Owners = New OwnersCollection(Me) : VisibleOwners = New VisibleOwnersCollection(Me)
             Appointments = New AppointmentsCollection(Me) : SelectedDateRanges = New SelectedDateRanges(Me)
@@ -517,7 +515,6 @@ Namespace Infragistics.Win.UltraWinSchedule
 
     Public Class TimeInterval
         Public Property Interval As Integer = 1
-        Public Property IntervalUnits As Integer
     End Class
 
     Public Class TimeSlotRange

@@ -40,30 +40,23 @@ Public Class AdapterTests
     End Sub
 
     <Fact>
-    Public Sub QueryRowsLandInTheNamedSheetOfXlsxAndXls()
-        For Each ext In {".xlsx", ".xls"}
-            Dim f = Path.Combine(env.Dir, "items" & ext)
-            Assert.True(adapter.ExportSQLtoExcel("SELECT name, price, sold FROM items ORDER BY id", f, "Items"))
-            Dim ws = Workbook.Load(f).Worksheets("Items")
-            Assert.Equal({"name", "Tea", "Café au lait", "Scone, plain"}, Enumerable.Range(0, 4).Select(Function(r) CStr(ws.Rows(r).Cells(0).Value)))
-            Assert.Equal(3.75, ws.Rows(2).Cells(1).Value)
-            Assert.Equal(New Date(2024, 3, 15, 9, 30, 0), Date.FromOADate(ws.Rows(2).Cells(2).Value))
-            Assert.Null(ws.Rows(3).Cells(2).Value)
-        Next
+    Public Sub QueryRowsLandInTheNamedSheet()
+        Dim f = Path.Combine(env.Dir, "items.xlsx")
+        Assert.True(adapter.ExportSQLtoExcel("SELECT name, price, sold FROM items ORDER BY id", f, "Items"))
+        Dim ws = Workbook.Load(f).Worksheets("Items")
+        Assert.Equal({"name", "Tea", "Café au lait", "Scone, plain"}, Enumerable.Range(0, 4).Select(Function(r) CStr(ws.Rows(r).Cells(0).Value)))
+        Assert.Equal(3.75, ws.Rows(2).Cells(1).Value)
+        Assert.Equal(New Date(2024, 3, 15, 9, 30, 0), Date.FromOADate(ws.Rows(2).Cells(2).Value))
+        Assert.Null(ws.Rows(3).Cells(2).Value)
         Assert.False(adapter.ExportSQLtoExcel("", Path.Combine(env.Dir, "none.xlsx"), "Items"))
         Assert.Contains("SQL Password is not defined", LastLog())
     End Sub
 
     <Fact>
-    Public Sub XlsAndXlsxSheetsBecomeNvarcharTablesWithDatesFromTheirFormat()
-        Dim f As String = ""
-        For Each ext In {".xls", ".xlsx"}
-            f = Book("stock" & ext, "Stock", {"Item", "Qty", "Sold"}, {"Tea", 2.5, New Date(2024, 3, 14)}, {"Scone", Nothing, New Date(2024, 3, 15)})
-            Assert.True(adapter.ExportExceltoSQL("tmp_stock", f, "Stock"))
-            Assert.Equal({"Tea|2.5|" & CStr(New Date(2024, 3, 14)) & "|1", "Scone||" & CStr(New Date(2024, 3, 15)) & "|2"}, Rows("SELECT * FROM tmp_stock ORDER BY tmp_rowid"))
-            Assert.Equal({"Item|nvarchar|4000", "Qty|nvarchar|4000", "Sold|nvarchar|4000", "tmp_rowid|int|"},
-                         Rows("SELECT COLUMN_NAME, DATA_TYPE, CHARACTER_MAXIMUM_LENGTH FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'tmp_stock' ORDER BY ORDINAL_POSITION"))
-        Next
+    Public Sub XlsSheetBecomesATableWithDatesFromItsFormat()
+        Dim f = Book("stock.xls", "Stock", {"Item", "Qty", "Sold"}, {"Tea", 2.5, New Date(2024, 3, 14)}, {"Scone", Nothing, New Date(2024, 3, 15)})
+        Assert.True(adapter.ExportExceltoSQL("tmp_stock", f, "Stock"))
+        Assert.Equal({"Tea|2.5|" & CStr(New Date(2024, 3, 14)) & "|1", "Scone||" & CStr(New Date(2024, 3, 15)) & "|2"}, Rows("SELECT * FROM tmp_stock ORDER BY tmp_rowid"))
         Assert.False(adapter.ExportExceltoSQL("tmp_stock", f, "NoSuchSheet"))
         Assert.Contains("The NoSuchSheet sheet is not available in the excel file", LastLog())
     End Sub

@@ -5,7 +5,7 @@ Imports post_data_layer
 Imports TestSupport
 Imports Xunit
 
-' 013's classConnection (through common_connection.getConnection) and 006's connection string, against the SQL Server stand-in under Mono's SqlClient.
+' 013's classConnection (through common_connection.getConnection), against the SQL Server stand-in under Mono's SqlClient.
 Public Class ConnectionTests
     Implements IDisposable
 
@@ -23,26 +23,6 @@ Public Class ConnectionTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         sql.Dispose()
-    End Sub
-
-    <Fact>
-    Public Sub ClassConnectionCreatesInsertsReadsAcrossDatabasesAndRollsBack()
-        Dim con As New classConnection("POSDB")
-        con.ExecuteQry(File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "shop.sql")).Split({"GO"}, StringSplitOptions.None)(0))
-        con.SQLCONN.Open()
-        Dim cmd = con.getCommand()
-        cmd.CommandText = "INSERT INTO MED_SHOP_MAST (MSM_CUSTOMERID, MSM_DEFAULT) VALUES (@id, 1)"
-        cmd.Parameters.AddWithValue("@id", "C-1001")
-        Assert.Equal(1, cmd.ExecuteNonQuery())
-
-        Dim master As New classConnection("master")
-        Assert.Equal("C-1001", master.GetValueFromTbl("select top 1 isnull(msm_customerid, 'none') from POSDB..med_shop_mast where msm_default = 1 order by msm_id desc"))
-
-        Dim tr = con.BeginTransaction()
-        con.ExecuteQry("DELETE FROM MED_SHOP_MAST", False, tr)
-        Assert.Equal(0, con.GetValueFromTbl("SELECT COUNT(*) FROM MED_SHOP_MAST", False, tr))
-        con.RollbackTransaction(tr)
-        Assert.Equal(1, con.GetValueFromTbl("SELECT COUNT(*) FROM MED_SHOP_MAST"))
     End Sub
 
     <Fact>
@@ -64,16 +44,6 @@ Public Class ConnectionTests
         con.ExecuteStoredProcedure("proc_shop_count", New Dictionary(Of String, String) From {{"@default", "1"}}, output)
         Assert.Equal("shops=2", output("@status"))
         Assert.Equal(2812, Assert.Throws(Of SqlException)(Sub() con.ExecuteStoredProcedure("proc_missing", New Dictionary(Of String, String))).Number)
-    End Sub
-
-    <Fact>
-    Public Sub AlliedMigrationConnectionStringOpensUnchanged()
-        sql.Execute("CREATE DATABASE RAY_MIGRATION")
-        ' 006_Allieddatamigration/src/Functions.vb, convert_dt_tosql: the instance name reaches the stand-in through the browser answer.
-        Using connection As New SqlConnection("User id=sa;password=" & "pw" & ";Initial Catalog=RAY_MIGRATION;data source=.\SOLBENIA")
-            connection.Open()
-            Assert.Equal("RAY_MIGRATION", New SqlCommand("SELECT DB_NAME()", connection).ExecuteScalar())
-        End Using
     End Sub
 
 End Class

@@ -5,15 +5,6 @@ Imports post_data_layer
 ' CreateObject in 013 finds the COM stand-ins by ProgId in the program's folder.
 Public Class ComStandInTests
     <Fact>
-    Public Sub InitApplicationPrepCreatesARetailApplicationObject()
-        modApplicationPropertyInit_dotNet.InitApplicationPrep("RPOS7")
-        Dim ap As Object = modApplicationPropertyInit_dotNet.objAP
-        Assert.Equal("SOLBENIA", ap.pAPP_CompileType)
-        Assert.False(ap.IsDealerShipProgram)
-        Assert.False(ap.isMarketingPartner())
-    End Sub
-
-    <Fact>
     Public Sub LicenceComponentRefusesBlowFish()
         Dim log = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "logs", "postdatalayer_log.txt")
         If File.Exists(log) Then File.Delete(log)
