@@ -222,6 +222,7 @@ Public Class frmBlock_Resources
       Dim ToDate As DateTime
       Try
 
+        UGrid_Res.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
         Res_Emp_ID = UGrid_Res.ActiveCell.Row.Cells(0).Value
         Res_Emp_Name = UGrid_Res.ActiveCell.Row.Cells(1).Value
         from_time = UGrid_Res.ActiveCell.Row.Cells(2).Value

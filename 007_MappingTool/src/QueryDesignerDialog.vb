@@ -9,40 +9,18 @@ Imports System.Data.OleDb
 ''' offers to save the masters changed since their last save.
 ''' </summary>
 Public Class QueryDesignerDialog
-    Inherits Form
 
     Friend Shared _myschema As OleDbSchema
     Friend Shared queryPk As Integer
     Private builders As New List(Of QueryBuilder)
-    Private WithEvents _cmbMaster As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 220}
-    Private WithEvents _lstColumns As New ListBox With {.Dock = DockStyle.Left, .Width = 240}
-    Private _grid As New DataGridView With {.Dock = DockStyle.Fill, .AutoGenerateColumns = False, .AllowUserToAddRows = False}
 
     Public Sub New()
-        Text = "Mapping Tool"
-        Size = New Size(1000, 600)
-        Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
-        bar.Controls.Add(_cmbMaster)
-        For Each caption In {"Join...", "Relations...", "Filter...", "Add filter...", "Preview", "Save"}
-            Dim btn As New Button With {.Text = caption, .AutoSize = True}
-            AddHandler btn.Click, AddressOf _button_Click
-            bar.Controls.Add(btn)
-        Next
-        For Each p In {"dest_Field", "Table", "source_Field", "Alias", "GroupBy", "Sort", "Filter", "Output"}
-            Dim c As DataGridViewColumn
-            If p = "GroupBy" OrElse p = "Sort" Then
-                Dim t As Type = If(p = "Sort", GetType(Sort), GetType(GroupingAggregate))
-                c = New DataGridViewComboBoxColumn With {.DataSource = [Enum].GetValues(t), .ValueType = t}
-            ElseIf p = "Output" Then
-                c = New DataGridViewCheckBoxColumn
-            Else
-                c = New DataGridViewTextBoxColumn With {.ReadOnly = (p = "dest_Field" OrElse p = "Filter")}
-            End If
-            c.DataPropertyName = p
-            c.HeaderText = p
-            _grid.Columns.Add(c)
-        Next
-        Controls.AddRange(New Control() {_grid, _lstColumns, bar})
+        InitializeComponent()
+        _grid.AutoGenerateColumns = False
+        colGroupBy.DataSource = [Enum].GetValues(GetType(GroupingAggregate))
+        colGroupBy.ValueType = GetType(GroupingAggregate)
+        colSort.DataSource = [Enum].GetValues(GetType(Sort))
+        colSort.ValueType = GetType(Sort)
         LoadTemplate(My.Settings.ProductPk, My.Settings.TemplateTag, My.Settings.TemplatePk)
         If _cmbMaster.Items.Count > 0 Then _cmbMaster.SelectedIndex = 0
     End Sub
@@ -67,7 +45,8 @@ Public Class QueryDesignerDialog
         ' Saved relations go back into the shared schema; flag False: they are in rm_tp_relations.
         Dim relBuilder As New QueryBuilder("", CStr(productPk), templateTag)
         For Each r As DataRow In Query("select rmtr_pktable,rmtr_pkcolumn,rmtr_fktable,rmtr_fkcolumn,rmtr_relationtype from rm_tp_relations where rmtr_templatefk = ?", templatePk).Rows
-            Dim pkT As DataTable = _myschema.Tables(r(0).ToString()), fkT As DataTable = _myschema.Tables(r(2).ToString())
+            Dim pkT As DataTable = _myschema.Tables(r(0).ToString())
+            Dim fkT As DataTable = _myschema.Tables(r(2).ToString())
             If pkT Is Nothing OrElse fkT Is Nothing OrElse Not pkT.Columns.Contains(r(1).ToString()) OrElse Not fkT.Columns.Contains(r(3).ToString()) Then Continue For
             relBuilder.addRelation(pkT, pkT.Columns(r(1).ToString()), fkT, fkT.Columns(r(3).ToString()), r(4).ToString(), False)
         Next
@@ -84,18 +63,23 @@ Public Class QueryDesignerDialog
     ''' <summary>Returns the DType name of the column's .NET type, or "string" for types DType lacks.</summary>
     Public Function getDataType(columnName As String, tableName As String) As String
         Dim n As String = _myschema.Tables(tableName).Columns(columnName).DataType.Name
-        Return If([Enum].GetNames(GetType(DType)).Contains(n, StringComparer.OrdinalIgnoreCase), n, "string")
+        For Each name As String In [Enum].GetNames(GetType(DType))
+            If String.Compare(name, n, True) = 0 Then Return n
+        Next
+        Return "string"
     End Function
 
     Private ReadOnly Property Current As QueryBuilder
         Get
-            Return If(_cmbMaster.SelectedIndex < 0, Nothing, builders(_cmbMaster.SelectedIndex))
+            If _cmbMaster.SelectedIndex < 0 Then Return Nothing
+            Return builders(_cmbMaster.SelectedIndex)
         End Get
     End Property
 
     Private ReadOnly Property CurrentField As QueryField
         Get
-            Return If(_grid.CurrentRow Is Nothing, Nothing, TryCast(_grid.CurrentRow.DataBoundItem, QueryField))
+            If _grid.CurrentRow Is Nothing Then Return Nothing
+            Return TryCast(_grid.CurrentRow.DataBoundItem, QueryField)
         End Get
     End Property
 
@@ -119,26 +103,47 @@ Public Class QueryDesignerDialog
         _grid.Refresh()
     End Sub
 
-    Private Sub _button_Click(sender As Object, e As EventArgs)
+    ''' <summary>A relation added or deleted: every master's SQL is built again.</summary>
+    Private Sub AllDirty()
+        For Each x As QueryBuilder In builders
+            x._sqlIsDirty = True
+        Next
+    End Sub
+
+    Private Sub _button_Click(sender As Object, e As EventArgs) Handles _join.Click, _relations.Click, _filter.Click, _addFilter.Click, _preview.Click, _save.Click
         Dim b As QueryBuilder = Current
         If b Is Nothing Then Return
         Dim f As QueryField = CurrentField
-        Dim used As List(Of DataTable) = b.QueryFields.Where(Function(q) q.Output AndAlso Not String.IsNullOrEmpty(q.Table)).
-            Select(Function(q) _myschema.Tables(q.Table)).Where(Function(t) t IsNot Nothing).Distinct().ToList()
+        ' The tables of the output fields, each once.
+        Dim used As New List(Of DataTable)
+        For Each q As QueryField In b.QueryFields
+            If q.Output AndAlso Not String.IsNullOrEmpty(q.Table) Then
+                Dim tbl As DataTable = _myschema.Tables(q.Table)
+                If tbl IsNot Nothing AndAlso Not used.Contains(tbl) Then used.Add(tbl)
+            End If
+        Next
         Select Case CType(sender, Button).Text
             Case "Join..."
                 ' With a current field's table, that table is the child side and the join type shows.
-                Dim t As DataTable = If(f Is Nothing OrElse String.IsNullOrEmpty(f.Table), Nothing, _myschema.Tables(f.Table))
-                Using d As JoinDialog = If(t Is Nothing, New JoinDialog(used), New JoinDialog(t, used.Where(Function(x) x IsNot t).ToList()))
+                Dim t As DataTable = Nothing
+                If f IsNot Nothing AndAlso Not String.IsNullOrEmpty(f.Table) Then t = _myschema.Tables(f.Table)
+                Dim d As JoinDialog
+                If t Is Nothing Then
+                    d = New JoinDialog(used)
+                Else
+                    used.Remove(t)
+                    d = New JoinDialog(t, used)
+                End If
+                Using d
                     If d.ShowDialog(Me) = DialogResult.OK Then
                         b.addRelation(d.pkTable, d.pkColumn, d.fkTable, d.fkColumn, d.relation_type)
-                        builders.ForEach(Sub(x) x._sqlIsDirty = True)
+                        AllDirty()
                     End If
                 End Using
             Case "Relations..."
                 Using d As New CustomDialog("select RMTR_PKTABLE,RMTR_PKCOLUMN,RMTR_FKTABLE,RMTR_FKCOLUMN,RMTR_RELATIONTYPE from rm_tp_relations where rmtr_templatefk = " & queryPk, _myschema, queryPk)
                     d.ShowDialog(Me)
-                    If d.sqlDirty Then builders.ForEach(Sub(x) x._sqlIsDirty = True)
+                    If d.sqlDirty Then AllDirty()
                 End Using
             Case "Filter..."
                 If f Is Nothing OrElse String.IsNullOrEmpty(f.Table) Then Return
@@ -152,8 +157,13 @@ Public Class QueryDesignerDialog
                 End Using
             Case "Add filter..."
                 ' A filter on any source column: a field with no destination, saved with an empty RMTT_DESTCOLUMN.
-                Dim nf As New QueryField With {.Filter = ""}
-                Using d As New FilterEditorForm(_myschema.Tables.Cast(Of DataTable).ToList(), Me)
+                Dim nf As New QueryField
+                nf.Filter = ""
+                Dim all As New List(Of DataTable)
+                For Each t As DataTable In _myschema.Tables
+                    all.Add(t)
+                Next
+                Using d As New FilterEditorForm(all, Me)
                     d.QueryField = nf
                     If d.ShowDialog(Me) = DialogResult.OK AndAlso d.Value.Length > 0 Then
                         nf.Filter = d.Value
@@ -163,7 +173,11 @@ Public Class QueryDesignerDialog
                     End If
                 End Using
             Case "Preview"
-                b.GroupBy = b.QueryFields.Any(Function(q) q.Output AndAlso q.GroupBy <> GroupingAggregate.GroupBy)
+                Dim grouped As Boolean = False
+                For Each q As QueryField In b.QueryFields
+                    If q.Output AndAlso q.GroupBy <> GroupingAggregate.GroupBy Then grouped = True
+                Next
+                b.GroupBy = grouped
                 Using d As New DataPreviewDialog(b.Sql)
                     d.ShowDialog(Me)
                 End Using
@@ -178,10 +192,12 @@ Public Class QueryDesignerDialog
         Dim tx As OleDbTransaction = con.BeginTransaction()
         Try
             Command("delete from RM_TP_TEMPLATEMAPPING where RMTT_MASTERNAME = ? and RMTT_TEMPLATEFK = ?", tx, b.MasterName, queryPk).ExecuteNonQuery()
-            For Each f As QueryField In b.QueryFields.Where(Function(q) q.Output)
-                Command("insert into RM_TP_TEMPLATEMAPPING (RMTT_DESTCOLUMN,RMTT_SOURCECOLUMN,RMTT_GROUPBY,RMTT_SORT,RMTT_TABLENAME,RMTT_FILTER,RMTT_ALIAS,RMTT_DATATYPE,RMTT_WHEREOPERAND,RMTT_MASTERNAME,RMTT_TEMPLATEFK) values (?,?,?,?,?,?,?,?,?,?,?)", tx,
-                        If(f.dest_Field, ""), If(f.source_Field, ""), CInt(f.GroupBy), CInt(f.Sort), If(f.Table, ""), If(f.Filter, ""),
-                        If(f.Alias, ""), If(f.dest_DataType, ""), If(f.where_OP, ""), b.MasterName, queryPk).ExecuteNonQuery()
+            For Each f As QueryField In b.QueryFields
+                If f.Output Then
+                    Command("insert into RM_TP_TEMPLATEMAPPING (RMTT_DESTCOLUMN,RMTT_SOURCECOLUMN,RMTT_GROUPBY,RMTT_SORT,RMTT_TABLENAME,RMTT_FILTER,RMTT_ALIAS,RMTT_DATATYPE,RMTT_WHEREOPERAND,RMTT_MASTERNAME,RMTT_TEMPLATEFK) values (?,?,?,?,?,?,?,?,?,?,?)", tx,
+                            f.dest_Field & "", f.source_Field & "", CInt(f.GroupBy), CInt(f.Sort), f.Table & "", f.Filter & "",
+                            f.Alias & "", f.dest_DataType & "", f.where_OP & "", b.MasterName, queryPk).ExecuteNonQuery()
+                End If
             Next
             tx.Commit()
             b.NewChangeMade = False
@@ -209,11 +225,16 @@ Public Class QueryDesignerDialog
     End Function
 
     Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
-        Dim unsaved As List(Of QueryBuilder) = builders.Where(Function(b) b.NewChangeMade).ToList()
+        Dim unsaved As New List(Of QueryBuilder)
+        For Each b As QueryBuilder In builders
+            If b.NewChangeMade Then unsaved.Add(b)
+        Next
         If unsaved.Count > 0 Then
             Using d As New DataPreviewDialog(unsaved)
                 If d.ShowDialog(Me) = DialogResult.OK Then
-                    unsaved.Where(Function(b) d.masterNames.Contains(CStr(b.MasterName))).ToList().ForEach(AddressOf Save)
+                    For Each b As QueryBuilder In unsaved
+                        If d.masterNames.Contains(CStr(b.MasterName)) Then Save(b)
+                    Next
                 End If
             End Using
         End If

@@ -5,8 +5,8 @@ Imports System.Text.RegularExpressions
 ''' <summary>
 ''' One row of a master's mapping: the destination (Excel) column and the source column, constant
 ''' or filter feeding it. Source columns are held as Table + "[column]"; a field with no Table holds
-''' a constant expression in source_Field. Alias, GroupBy and Output raise PropertyChanged, which
-''' QueryBuilder's list handler acts on.
+''' a constant expression in source_Field. The properties the designer's grid edits raise
+''' PropertyChanged, which QueryBuilder's list handler acts on.
 ''' </summary>
 Public Class QueryField
     Implements INotifyPropertyChanged
@@ -15,14 +15,14 @@ Public Class QueryField
     Private _alias As String
     Private _groupBy As GroupingAggregate
     Private _output As Boolean
+    Private _sort As Sort
+    Private _table As String
+    Private _source As String
 
     ''' <summary>A mandatory field's name starts with "* ".</summary>
     Public Property dest_Field As String
     ''' <summary>The DType category as a digit: "0" number, "1" text, "2" date, "3" boolean, "4" guid.</summary>
     Public Property dest_DataType As String
-    Public Property source_Field As String
-    Public Property Table As String
-    Public Property Sort As Sort
     ''' <summary>The text FilterEditorForm.Value writes, e.g. "Contains 'ab'" or "BETWEEN 1 AND 5".</summary>
     Public Property Filter As String
     Public Property is_Mandatory As Boolean
@@ -30,13 +30,17 @@ Public Class QueryField
     ''' <summary>"And" or "Or": joins this field's filter to the one before it.</summary>
     Public Property where_OP As String = "And"
 
+    Private Sub OnPropertyChanged(propName As String)
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(propName))
+    End Sub
+
     Public Property [Alias] As String
         Get
             Return _alias
         End Get
         Set(value As String)
             _alias = value
-            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Alias"))
+            OnPropertyChanged("Alias")
         End Set
     End Property
 
@@ -46,7 +50,7 @@ Public Class QueryField
         End Get
         Set(value As GroupingAggregate)
             _groupBy = value
-            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("GroupBy"))
+            OnPropertyChanged("GroupBy")
         End Set
     End Property
 
@@ -56,7 +60,37 @@ Public Class QueryField
         End Get
         Set(value As Boolean)
             _output = value
-            RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Output"))
+            OnPropertyChanged("Output")
+        End Set
+    End Property
+
+    Public Property Sort As Sort
+        Get
+            Return _sort
+        End Get
+        Set(value As Sort)
+            _sort = value
+            OnPropertyChanged("Sort")
+        End Set
+    End Property
+
+    Public Property Table As String
+        Get
+            Return _table
+        End Get
+        Set(value As String)
+            _table = value
+            OnPropertyChanged("Table")
+        End Set
+    End Property
+
+    Public Property source_Field As String
+        Get
+            Return _source
+        End Get
+        Set(value As String)
+            _source = value
+            OnPropertyChanged("source_Field")
         End Set
     End Property
 
@@ -67,7 +101,10 @@ Public Class QueryField
     ''' </summary>
     Public Function GetFullName(groupBy As Boolean, flag As Integer) As String
         If flag = 1 Then
-            Return If(is_Mandatory, "* " & OleDbSchema.BracketName(dest_Field.Substring(2)), OleDbSchema.BracketName(dest_Field))
+            If is_Mandatory Then
+                Return "* " & OleDbSchema.BracketName(dest_Field.Substring(2))
+            End If
+            Return OleDbSchema.BracketName(dest_Field)
         End If
         If String.IsNullOrEmpty(Table) Then Return source_Field
         Dim col As String = Table & "." & OleDbSchema.BracketName(source_Field)
@@ -95,19 +132,31 @@ Public Class QueryField
         Dim m As Match = Regex.Match(Filter, "^BETWEEN\s+(.+?)\s+AND\s+(.+)$", RegexOptions.IgnoreCase)
         If m.Success Then Return String.Format("{0} BETWEEN {1} AND {2}", col, Literal(m.Groups(1).Value), Literal(m.Groups(2).Value))
         Dim parts As String() = Filter.Split(New Char() {" "c}, 2)
-        Dim v As String = If(parts.Length = 2, parts(1), "")
+        Dim v As String = ""
+        If parts.Length = 2 Then v = parts(1)
         Select Case parts(0).ToLower()
-            Case "isnull" : Return col & " IS NULL"
-            Case "isnotnull" : Return col & " IS NOT NULL"
-            Case "contains" : Return col & " LIKE " & Literal(v, "%", "%")
-            Case "startswith" : Return col & " LIKE " & Literal(v, "", "%")
-            Case "endswith" : Return col & " LIKE " & Literal(v, "%", "")
-            Case "is", "equalto" : Return col & " = " & Literal(v)
-            Case "isnot", "notequalto" : Return col & " <> " & Literal(v)
-            Case "greaterthan" : Return col & " > " & Literal(v)
-            Case "greaterthanorequalto" : Return col & " >= " & Literal(v)
-            Case "lesserthan" : Return col & " < " & Literal(v)
-            Case "lesserthanorequalto" : Return col & " <= " & Literal(v)
+            Case "isnull"
+                Return col & " IS NULL"
+            Case "isnotnull"
+                Return col & " IS NOT NULL"
+            Case "contains"
+                Return col & " LIKE " & Literal(v, "%", "%")
+            Case "startswith"
+                Return col & " LIKE " & Literal(v, "", "%")
+            Case "endswith"
+                Return col & " LIKE " & Literal(v, "%", "")
+            Case "is", "equalto"
+                Return col & " = " & Literal(v)
+            Case "isnot", "notequalto"
+                Return col & " <> " & Literal(v)
+            Case "greaterthan"
+                Return col & " > " & Literal(v)
+            Case "greaterthanorequalto"
+                Return col & " >= " & Literal(v)
+            Case "lesserthan"
+                Return col & " < " & Literal(v)
+            Case "lesserthanorequalto"
+                Return col & " <= " & Literal(v)
         End Select
         Return col & " " & Filter
     End Function

@@ -100,6 +100,20 @@ Public Class MappingToolTests
     End Sub
 
     <Fact>
+    Public Sub SortingAFieldInTheGridRebuildsTheSql()
+        Dim f = Field("Qty", "Orders", "[Qty]", "0")
+        Dim b = Builder(f)
+        ' Sql first reads the workbook's name from rm_template; with no connection here that fails with a message box, closed at once.
+        Using t As New Timer With {.Interval = 50, .Enabled = True}
+            AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(m) m.Modal).ToList().ForEach(Sub(m) m.Close())
+            Dim before = b.Sql
+            f.Sort = Sort.Descending
+            Assert.DoesNotContain("ORDER BY", before)
+            Assert.EndsWith("ORDER BY" & vbCrLf & vbTab & "Orders.[Qty] DESC", b.Sql)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub RemovingTheLastMappingLeavesNoSelectStatement()
         Dim f = Field("Qty", "Orders", "[Qty]", "0")
         Dim b = Builder(f)

@@ -195,10 +195,11 @@ Public Class JobTests
                     ' A block around it is refused.
                     b.DTFrom.DateTime = day.AddHours(12) : b.DTTo.DateTime = day.AddHours(15)
                     b.CMDOK.PerformClick()
-                    ' Edited in the grid (Enter saves): it now ends 14:30.
+                    ' Edited in the grid: 14:30 typed into the end, and one Enter saves it.
                     Dim row = b.UGrid_Res.Rows(0)
                     b.UGrid_Res.ActiveCell = row.Cells("To Date")
-                    row.Cells("To Date").Value = day.AddHours(14.5)
+                    b.UGrid_Res.PerformAction(UltraGridAction.EnterEditMode)
+                    b.UGrid_Res.Controls.OfType(Of DataGridView).Single().EditingControl.Text = day.AddHours(14.5).ToString()
                     Dialogs.Fire(b, "UGrid_Res_KeyDown", New KeyEventArgs(Keys.Enter))
                     edited = Q($"SELECT ta_App_Type + '|' + ta_App_Description + '|' + CAST(ta_App_Duration AS varchar(5)) FROM tblAppointments JOIN tbl_Res_Emp_Blk ON TREB_APP_ID = ta_ID WHERE ta_App_Employee_Fk = 2 AND ta_App_To_Time = '{Canon(day.AddHours(14.5))}' AND TREB_ToDate = ta_App_To_Time")
                     ' Deleted.
