@@ -231,7 +231,8 @@ Partial Public Class FilterEditorForm
             _isReset = False
         Else
             _isReset = True
-            criteria = String.Empty : _value.Text = String.Empty
+            criteria = String.Empty
+            _value.Text = String.Empty
         End If
     End Sub
     Private Sub UpdateSimple()

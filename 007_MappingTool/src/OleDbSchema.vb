@@ -17,6 +17,9 @@ Public Class OleDbSchema
     ''' <summary>"[dbo].[Orders]", or "[Orders]" when the table has no schema name.</summary>
     Public Shared Function GetFullTableName(dt As DataTable) As String
         Dim schema As String = TryCast(dt.ExtendedProperties("schema"), String)
-        Return If(String.IsNullOrEmpty(schema), "", BracketName(schema) & ".") & BracketName(dt.TableName)
+        If String.IsNullOrEmpty(schema) Then
+            Return BracketName(dt.TableName)
+        End If
+        Return BracketName(schema) & "." & BracketName(dt.TableName)
     End Function
 End Class

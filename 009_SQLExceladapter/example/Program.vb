@@ -23,7 +23,7 @@ Module Program
         Show("ExportSQLtoExcel("""", ...)", adapter.ExportSQLtoExcel("", IO.Path.Combine(args(3), "empty.xlsx"), args(2)))
         Show("ExportExceltoSQL(tmp_import_x, export.xlsx, NoSuchSheet)", adapter.ExportExceltoSQL("tmp_import_x", IO.Path.Combine(args(3), "export.xlsx"), "NoSuchSheet"))
         Console.WriteLine("messages: " & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "logs", "SQLExceladapter_log.txt"))
-        Return If(ok, 0, 1)
+        Return IIf(ok, 0, 1)
     End Function
 
     Private Function Show(what As String, result As Boolean) As Boolean

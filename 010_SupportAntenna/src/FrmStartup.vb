@@ -288,7 +288,11 @@ Public Class FrmStartup
         Try
             ' The interval is read again on every tick, so a changed _RefreshInterval applies from
             ' the next cycle.
-            Timer1.Interval = If(ObjAntenna._RefreshInterval > 0, ObjAntenna._RefreshInterval, 300000)
+            If ObjAntenna._RefreshInterval > 0 Then
+                Timer1.Interval = ObjAntenna._RefreshInterval
+            Else
+                Timer1.Interval = 300000
+            End If
 
             If IsConnectionAvailable() Then
                 ShowStatus(True, True)

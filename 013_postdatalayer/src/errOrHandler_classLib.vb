@@ -11,7 +11,7 @@ Public Module ErrorHandler
         Try
             Dim assume As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name
 
-            Dim logFile As String = System.AppDomain.CurrentDomain.BaseDirectory & "\logs\" & If(logname = "", assume & "_log.txt", logname)
+            Dim logFile As String = System.AppDomain.CurrentDomain.BaseDirectory & "\logs\" & IIf(logname = "", assume & "_log.txt", logname)
             Dim fInfo As IO.FileInfo = New IO.FileInfo(logFile)
             fInfo.Directory.Create() ' If the directory already exists, this method does nothing.
             Using strw As New IO.StreamWriter(IO.File.Open(logFile, IO.FileMode.Append, IO.FileAccess.Write))
