@@ -333,7 +333,7 @@ Public Class dashBoardDataLayer
             Dim outputParams As Dictionary(Of String, String) = New Dictionary(Of String, String)()
             Dim txt As String = ""
             Dim inputparm As Dictionary(Of String, String) = New Dictionary(Of String, String)()
-            inputparm.Add("@iswebsync ", "1")
+            inputparm.Add("@iswebsync", "1")
             outputParams.Add("@RESULT", "")
             Dim ocn = New classConnection(dbname)
             txt = procedure_name
@@ -364,7 +364,7 @@ Public Class dashBoardDataLayer
                 Dim msg As String = r("MessageText").ToString
                 ' A message is kept unless it reports both zero allocation and zero consistency
                 ' errors. An empty list is also what a failure returns.
-                If Not (msg.Contains("0 allocation") And msg.Contains("0 consistency")) Then
+                If Not (Text.RegularExpressions.Regex.IsMatch(msg, "\b0 allocation") And Text.RegularExpressions.Regex.IsMatch(msg, "\b0 consistency")) Then
                     results.Add(msg)
                 End If
             Next

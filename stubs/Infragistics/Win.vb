@@ -351,6 +351,13 @@ Namespace Infragistics.Win
             RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As ValueListItem)
+            If _list IsNot Nothing AndAlso _list.SortStyle <> ValueListSortStyle.None Then ' a sorted list puts the item in its place
+                Dim sign As Integer = If(_list.SortStyle = ValueListSortStyle.Descending, -1, 1)
+                index = 0
+                While index < Count AndAlso sign * StringComparer.CurrentCultureIgnoreCase.Compare(Items(index).DisplayText, item.DisplayText) <= 0
+                    index += 1
+                End While
+            End If
             MyBase.InsertItem(index, item) : RaiseEvent Changed(Me, EventArgs.Empty)
         End Sub
         Protected Overrides Sub RemoveItem(index As Integer)

@@ -83,10 +83,11 @@ partial class Session {
     var db = t.Count > 3 && t[2].Sym("(") ? DbName(NameOf(t[3], c)) : Db;
     List<object[]> bad; using (var x = OpenFile(Server.PathOf(db), true)) bad = On(x, "PRAGMA integrity_check").Where(r => (string)r[0] != "ok").ToList();
     var id = Server.Databases().First(d => d.name == db).id;
-    if (t.Any(x => x.Is("tableresults")))
-      Send(new(new() { "Error", "Level", "State", "MessageText", "DbId" }, new() { "int", "int", "int", "nvarchar(2048)", "int" }, bad.Select(r => new object[] { 8939L, 16L, 1L, r[0], id }).ToList(), bad.Count), null, c);
-    else foreach (var r in bad) c.W.Message(false, 8939, 16, (string)r[0]);
-    if (!t.Any(x => x.Is("no_infomsgs"))) c.W.Message(false, 8989, 0, $"CHECKDB found 0 allocation errors and {bad.Count} consistency errors in database '{db}'.");
+    var rows = bad.Select(r => new object[] { 8939L, 16L, 1L, r[0], id }).ToList();
+    if (!t.Any(x => x.Is("no_infomsgs"))) rows.Add(new object[] { 8989L, 0L, 1L, $"CHECKDB found 0 allocation errors and {bad.Count} consistency errors in database '{db}'.", id });
+    if (t.Any(x => x.Is("tableresults"))) // the messages as rows
+      Send(new(new() { "Error", "Level", "State", "MessageText", "DbId" }, new() { "int", "int", "int", "nvarchar(2048)", "int" }, rows, rows.Count), null, c);
+    else foreach (var r in rows) c.W.Message(false, (int)(long)r[0], (int)(long)r[1], (string)r[3]);
   }
 
   // sp_spaceused for a whole database: its size, then reserved/data/index/unused in KB.

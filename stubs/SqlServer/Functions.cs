@@ -149,7 +149,6 @@ static class Values {
     FN("dateadd", a => a[1] == null || a[2] == null ? null : Canon(DateAdd(Part(a[0]), Long(a[1]), Date(a[2]))));
     FN("datediff", a => a[1] == null || a[2] == null ? null : DateDiff(Part(a[0]), Date(a[1]), Date(a[2])));
     FN("min_active_rowversion", a => Cast(s.Dbts() + 1, "timestamp"), false);
-    FN("newid", a => Guid.NewGuid().ToString().ToUpperInvariant(), false);
     FN("db_name", a => a.Length == 0 || a[0] == null ? s.Db : s.Server.Databases().FirstOrDefault(d => d.id == Long(a[0])).name, false);
     FN("db_id", a => (long?)s.Server.Databases().FirstOrDefault(d => d.name.Equals(a.Length == 0 ? s.Db : Text(a[0]), StringComparison.OrdinalIgnoreCase)).id is long i && i > 0 ? i : null, false);
     FN("object_id", a => a[0] == null ? null : s.ObjectId(Text(a[0])), false);
@@ -159,7 +158,5 @@ static class Values {
     FN("serverproperty", a => Text(a[0]).ToLowerInvariant() switch {
       "productversion" => Server.Version, "productlevel" => "RTM", "edition" => "Developer Edition (64-bit)", "engineedition" => 3L, "productmajorversion" => "15",
       "machinename" or "servername" => Server.Name, "collation" => "SQL_Latin1_General_CP1_CI_AS", "isclustered" or "isintegratedsecurityonly" => 0L, _ => null }, false);
-    foreach (var (n, f) in new (string, Func<SqlError, object>)[] { ("error_message", e => e.Message), ("error_number", e => (long)e.Number), ("error_severity", e => (long)e.Class), ("error_state", e => 1L), ("error_line", e => 1L), ("error_procedure", e => null) })
-      FN(n, a => s.Caught == null ? null : f(s.Caught), false);
   }
 }

@@ -71,39 +71,36 @@ class Server {
     Regex.Split(script, @"^[ \t]*GO[ \t]*(?:--[^\n]*)?\r?$", RegexOptions.Multiline | RegexOptions.IgnoreCase).Where(b => b.Trim() != "");
 }
 
-class Ctx { public TdsWriter W; public Dictionary<string, Variable> Vars = new(); public int Kind = 0xFD; public long? Return; public bool Stop, Break, Continue; public int Try; }
+class Ctx { public TdsWriter W; public Dictionary<string, Variable> Vars = new(); public int Kind = 0xFD; public long? Return; public bool Stop, Break, Continue; }
 class Variable { public string Type; public object Value; }
 class Arg { public string Name; public object Value, Result; public bool Output, Default; public SqlT Type; public string Target, Bound; }
 
 partial class Session {
-  public readonly Server Server; public string Db; public string LastError; public SqlError Caught;
+  public readonly Server Server; public string Db; public string LastError;
   SqliteConnection conn; readonly string loginDb; SqlError fnError;
-  readonly HashSet<string> attached = new(), tableVars = new(); readonly List<string> savepoints = new();
+  readonly HashSet<string> attached = new(); List<object[]> into;
   int trancount; static long tranIds; long tranId; bool nocount, xactAbort; long identity, rowcount, lastErr;
-  static int spids = 50; readonly int spid = Interlocked.Increment(ref spids);
 
   public Session(Server s, string db) { Server = s; loginDb = db; Open(db); }
   void Open(string db) {
-    conn?.Dispose(); attached.Clear(); tableVars.Clear();
+    conn?.Dispose(); attached.Clear();
     conn = new SqliteConnection($"Data Source={Server.PathOf(db)};Mode=ReadWrite;Pooling=False;Default Timeout=30");
     conn.Open(); Values.Register(conn, this); Raw("PRAGMA foreign_keys=ON"); Db = db;
   }
   public void Close() { try { if (trancount > 0) Raw("ROLLBACK"); } catch (Exception) { } conn?.Dispose(); }
   public void Reset(TdsWriter w) {
-    if (trancount > 0) { Raw("ROLLBACK"); trancount = 0; savepoints.Clear(); }
+    if (trancount > 0) { Raw("ROLLBACK"); trancount = 0; }
     nocount = xactAbort = false; var old = Db; Open(loginDb);
     if (old != Db) w.EnvChange(1, Db, old);
   }
   public object Guard(Func<object> f) { try { return f(); } catch (SqlError e) { fnError = e; throw; } }
-  public bool TableVar(string n) => tableVars.Contains(n);
   static string Q(string s) => Tok.Q(s);
 
   // ---- requests ----
   public void RunBatch(string sql, TdsWriter w) {
     LastError = null; var c = new Ctx { W = w };
     bool ok = Guarded(c, () => Exec(TSql.Parse(TSql.Tokens(sql)), c));
-    foreach (var t in tableVars) Raw($"DROP TABLE IF EXISTS temp.{Q(t)}");
-    tableVars.Clear(); w.Done(0xFD, ok ? 0 : 2, 0, 0);
+    w.Done(0xFD, ok ? 0 : 2, 0, 0);
   }
   public void RunRpc(TdsReader r, TdsWriter w) {
     LastError = null;
@@ -112,12 +109,12 @@ partial class Session {
       r.U16(); var args = new List<Arg>(); var c = new Ctx { W = w, Kind = 0xFF }; long ret = 0;
       bool ok = Guarded(c, () => {
         while (r.More && r.Peek != 0xFF && r.Peek != 0x80) {
-          var n = r.BStr().ToLowerInvariant(); int st = r.U8(); var (t, v) = r.TypedValue();
-          args.Add(new Arg { Name = n == "" ? null : n, Output = (st & 1) != 0, Type = t, Value = v });
+          var n = r.BStr(); int st = r.U8(); var (t, v) = r.TypedValue();
+          args.Add(new Arg { Name = n == "" ? null : n.ToLowerInvariant(), Target = n, Output = (st & 1) != 0, Type = t, Value = v });
         }
         ret = Call(name, args, c);
       });
-      if (ok) { w.ReturnStatus((int)ret); for (int i = 0; i < args.Count; i++) if (args[i].Output) w.ReturnValue(i, args[i].Name ?? "", args[i].Type, args[i].Result); }
+      if (ok) { w.ReturnStatus((int)ret); for (int i = 0; i < args.Count; i++) if (args[i].Output) w.ReturnValue(i, args[i].Target, args[i].Type, args[i].Result); }
       if (!ok && r.More && r.Peek != 0xFF && r.Peek != 0x80) r.Pos = r.End; // parameters left unread after an error
       if (r.More) r.U8();
       w.Done(0xFE, (ok ? 0 : 2) | (r.More ? 1 : 0), 0xE0, 0);
@@ -128,9 +125,8 @@ partial class Session {
     bool ok = Guarded(c, () => {
       int req = r.U16(); string Name() => Encoding.Unicode.GetString(r.Bytes(r.U8())); // SqlClient gives a transaction's name length in bytes
       if (req == 5) { r.U8(); Name(); Begin(c); }
-      else if (req == 7 || req == 8) { var n = Name(); int f = r.U8(); if (req == 7) Commit(c); else Rollback(c, n); if ((f & 1) != 0) { r.U8(); Name(); Begin(c); } }
-      else if (req == 9) Save(c, Name());
-      else throw Unsupported("distributed transaction");
+      else if (req == 7 || req == 8) { Name(); int f = r.U8(); if (req == 7) Commit(c); else Rollback(c); if ((f & 1) != 0) { r.U8(); Name(); Begin(c); } }
+      else throw Unsupported(req == 9 ? "SAVE TRANSACTION" : "distributed transaction");
     });
     w.Done(0xFD, ok ? 0 : 2, 0, 0);
   }
@@ -161,11 +157,6 @@ partial class Session {
         }
         break;
       case IfNode f: if (Cond(f.Cond, c)) Exec(f.Then, c); else if (f.Else != null) Exec(f.Else, c); break;
-      case TryNode t:
-        c.Try++;
-        try { Exec(t.Try, c); c.Try--; }
-        catch (Exception e) when (e is SqlError || e is SqliteException) { c.Try--; Caught = Map(e); lastErr = Caught.Number; AfterError(c); Exec(t.Catch, c); }
-        break;
       case Stmt s: Statement(s.T, c); break;
     }
   }
@@ -174,7 +165,6 @@ partial class Session {
     string w0 = t[0].T.ToLowerInvariant(), w1 = t.Count > 1 && t[1].K == K.Word ? t[1].T.ToLowerInvariant() : "";
     if (t[0].K != K.Word) throw new SqlError(102, $"Incorrect syntax near '{t[0].T}'.");
     string Arg(int i) => i < t.Count && (t[i].Name || t[i].K == K.Var) ? (t[i].K == K.Var ? Values.Text(Var(t[i].T, c)) : t[i].T) : throw new SqlError(102, $"Incorrect syntax near '{t[Math.Min(i, t.Count - 1)].T}'.");
-    string TranName(int i) { while (i < t.Count && t[i].Is("tran", "transaction", "work")) i++; return i < t.Count ? Arg(i) : null; }
     switch (w0) {
       case "use": Use(Arg(1), c); return;
       case "create" when w1 == "database": Server.Create(Arg(2)); return;
@@ -202,16 +192,10 @@ partial class Session {
       case "truncate": Truncate(t, c); return;
       case "begin" when w1 is "tran" or "transaction": Begin(c); return;
       case "commit": Commit(c); return;
-      case "rollback": Rollback(c, TranName(1)); return;
-      case "save": Save(c, TranName(1)); return;
+      case "rollback": Rollback(c); return;
       case "declare": Declare(t, c); return;
       case "set": Set(t, c); return;
       case "print": c.W.Message(false, 0, 0, Values.Text(Eval(t.GetRange(1, t.Count - 1), c) ?? "")); return;
-      case "raiserror": RaisError(t, c); return;
-      case "throw":
-        if (t.Count == 1) throw Caught ?? new SqlError(10704, "To rethrow an error, a THROW statement must be used inside a CATCH block.");
-        var a = Split(t, 1, t.Count).Select(x => Eval(x, c)).ToList();
-        throw new SqlError((int)Values.Long(a[0]), Values.Text(a[1]));
       case "return": c.Return = t.Count > 1 ? Values.Long(Eval(t.GetRange(1, t.Count - 1), c)) : 0; c.Stop = true; return;
       case "break": c.Break = true; return;
       case "continue": c.Continue = true; return;
@@ -219,7 +203,7 @@ partial class Session {
       case "select": Select(t, c); return;
       case "with": Run(t, c, 0xC1); return;
       case "insert" when w1 == "bulk": InsertBulk(t); return;
-      case "insert": if (!t[1].Is("into")) t.Insert(1, new(K.Word, "INTO")); if (!OpenRowsetInsert(t, c)) Run(t, c, 0xC3); return;
+      case "insert": if (!t[1].Is("into")) t.Insert(1, new(K.Word, "INTO")); if (!OpenRowsetInsert(t, c) && !InsertExec(t, c)) Run(t, c, 0xC3); return;
       case "update": Run(t, c, 0xC5); return;
       case "delete": if (!t[1].Is("from")) t.Insert(1, new(K.Word, "FROM")); Run(t, c, 0xC4); return;
       case "create" or "drop" when w1 is "index" or "unique" or "view" or "nonclustered" or "clustered": Run(t, c, 0); return;
@@ -268,6 +252,7 @@ partial class Session {
     return new(names, decls, rows, rows.Count);
   }
   void Send(Result r, Rewriter rw, Ctx c) {
+    if (into != null) { into.AddRange(r.rows); return; } // INSERT ... EXEC takes the rows
     var cols = r.names.Select((n, i) => (n, TypeFor(r.decls[i], r.rows.Select(x => x[i])))).ToList();
     var body = new TdsWriter(); body.ColMetadata(cols);
     foreach (var row in fmtOnly ? new() : r.rows) { body.U8(0xD1); for (int i = 0; i < cols.Count; i++) body.Value(cols[i].Item2, row[i]); }
@@ -308,7 +293,7 @@ partial class Session {
 
   object Var(string name, Ctx c) => name switch {
     "@__identity" => identity == 0 ? null : identity, "@__rowcount" => rowcount, "@__trancount" => (long)trancount, "@__error" => lastErr,
-    "@__version" => Server.VersionText, "@__spid" => (long)spid, "@__servername" => Server.Name,
+    "@__version" => Server.VersionText,
     _ => c.Vars.TryGetValue(name, out var v) ? v.Value : throw new SqlError(137, $"Must declare the scalar variable \"{name}\".") };
   object Eval(List<Tok> expr, Ctx c) {
     var t = new List<Tok> { new(K.Word, "SELECT") }; t.AddRange(expr);
@@ -354,16 +339,11 @@ partial class Session {
     if (trancount == 0) throw new SqlError(3902, "The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.");
     if (trancount == 1) { Raw("COMMIT"); EndTran(c, 9); } else trancount--;
   }
-  void Rollback(Ctx c, string name) {
+  void Rollback(Ctx c) {
     if (trancount == 0) throw new SqlError(3903, "The ROLLBACK TRANSACTION request has no corresponding BEGIN TRANSACTION.");
-    if (!string.IsNullOrEmpty(name) && savepoints.Contains(name, StringComparer.OrdinalIgnoreCase)) { Raw($"ROLLBACK TO {Q(name)}"); return; }
     Raw("ROLLBACK"); EndTran(c, 10);
   }
-  void EndTran(Ctx c, int type) { trancount = 0; savepoints.Clear(); c.W.EnvChangeBytes(type, Array.Empty<byte>(), BitConverter.GetBytes(tranId)); }
-  void Save(Ctx c, string name) {
-    if (trancount == 0) throw new SqlError(628, "Cannot issue SAVE TRANSACTION when there is no active transaction.");
-    Raw($"SAVEPOINT {Q(name)}"); savepoints.Add(name);
-  }
+  void EndTran(Ctx c, int type) { trancount = 0; c.W.EnvChangeBytes(type, Array.Empty<byte>(), BitConverter.GetBytes(tranId)); }
 
   // ---- errors from SQLite, in SQL Server's numbers ----
   SqlError Map(Exception e) {

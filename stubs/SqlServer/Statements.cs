@@ -126,28 +126,25 @@ partial class Session {
   }
 
   // ---- variables ----
-  record Decl(string Name, string Type, List<Tok> Default, bool Output, List<Tok> Table);
+  record Decl(string Name, string Type, List<Tok> Default, bool Output);
   static List<Decl> Decls(List<Tok> t, int a, int b) {
     var o = new List<Decl>();
     foreach (var it in Split(t, a, b)) {
       if (it[0].K != K.Var) throw new SqlError(102, $"Incorrect syntax near '{it[0].T}'.");
       int i = 1; if (i < it.Count && it[i].Is("as")) i++;
-      if (i < it.Count && it[i].Is("cursor")) throw Unsupported("CURSOR");
-      if (i < it.Count && it[i].Is("table")) { o.Add(new(it[0].T, "table", null, false, it.GetRange(i + 1, it.Count - i - 1))); continue; }
+      if (i < it.Count && it[i].Is("cursor", "table")) throw Unsupported(it[i].T.ToUpperInvariant());
       var type = new StringBuilder();
       while (i < it.Count && !it[i].Sym("=") && !it[i].Is("output", "out", "readonly")) type.Append(it[i++].T);
       List<Tok> def = null; bool output = false;
       if (i < it.Count && it[i].Sym("=")) { int j = i + 1; while (j < it.Count && !it[j].Is("output", "out", "readonly")) j++; def = it.GetRange(i + 1, j - i - 1); i = j; }
       for (; i < it.Count; i++) output |= it[i].Is("output", "out");
-      o.Add(new(it[0].T, type.ToString().ToLowerInvariant(), def, output, null));
+      o.Add(new(it[0].T, type.ToString().ToLowerInvariant(), def, output));
     }
     return o;
   }
   void Declare(List<Tok> t, Ctx c) {
-    foreach (var d in Decls(t, 1, t.Count)) {
-      if (d.Table != null) { tableVars.Add(d.Name); CreateTable(new List<Tok> { W("CREATE"), W("TABLE"), new(K.Quoted, d.Name) }.Concat(d.Table).ToList(), c, true); continue; }
+    foreach (var d in Decls(t, 1, t.Count))
       c.Vars[d.Name] = new Variable { Type = d.Type, Value = d.Default == null ? null : Values.Cast(Eval(d.Default, c), d.Type) };
-    }
   }
   void Set(List<Tok> t, Ctx c) {
     if (t.Count > 3 && t[1].K == K.Var) {
@@ -220,17 +217,16 @@ partial class Session {
     Done(c, 0xC3, r.rows.Count);
   }
 
-  void RaisError(List<Tok> t, Ctx c) {
-    if (t.Count < 2 || !t[1].Sym("(")) throw new SqlError(102, "Incorrect syntax near 'RAISERROR'.");
-    var a = Split(t, 2, TSql.Match(t, 1)).Select(x => Eval(x, c)).ToList(); int ai = 3;
-    var msg = Regex.Replace(a[0] is string s ? s : $"Error {a[0]}", @"%[-+ 0#]*\d*(?:\.\d+)?[hl]?([sdiuxXo%])", m => m.Groups[1].Value == "%" ? "%" : ai < a.Count ? Values.Text(a[ai++]) : "(null)");
-    int num = a[0] is string ? 50000 : (int)Values.Long(a[0]), sev = (int)Values.Long(a[1]);
-    if (sev > 10 && c.Try > 0) throw new SqlError(num, msg, sev);
-    c.W.Message(sev > 10, num, sev, msg);
-    if (sev > 10) { lastErr = num; LastError = $"Msg {num}: {msg}"; }
-  }
-
   // ---- procedures ----
+  // INSERT INTO t [(columns)] EXEC ...: the rows that the procedure or batch returns go into t.
+  bool InsertExec(List<Tok> t, Ctx c) {
+    int e = t.FindIndex(x => x.Is("exec", "execute")); if (e < 0) return false;
+    var rows = new List<object[]>(); into = rows;
+    try { ExecStmt(t.GetRange(e, t.Count - e), c); } finally { into = null; }
+    var head = new Rewriter(this).Sql(t.GetRange(0, e));
+    foreach (var row in rows) Rows($"{head} VALUES ({string.Join(",", row.Select((_, i) => "@p" + i))})", row);
+    Done(c, 0xC3, rows.Count); return true;
+  }
   void ExecStmt(List<Tok> t, Ctx c) {
     if (t.Count > 1 && t[1].Sym("(")) {
       var sql = Values.Text(Eval(t.GetRange(2, TSql.Match(t, 1) - 2), c));
@@ -335,20 +331,15 @@ partial class Session {
   }
 
   const string ObjCols = "name nvarchar(128), object_id int, principal_id int, schema_id int, parent_object_id int, type char(2), type_desc nvarchar(60), create_date datetime, modify_date datetime, is_ms_shipped bit";
-  const string ColCols = "TABLE_CATALOG nvarchar(128), TABLE_SCHEMA nvarchar(128), TABLE_NAME nvarchar(128)";
   static readonly Dictionary<string, string> CatalogCols = new() {
     ["sys.objects"] = ObjCols, ["sys.tables"] = ObjCols, ["sys.views"] = ObjCols, ["sys.procedures"] = ObjCols,
     ["sysobjects"] = "name nvarchar(128), id int, xtype char(2), uid smallint, type char(2), crdate datetime, parent_obj int",
     ["sys.columns"] = "object_id int, name nvarchar(128), column_id int, system_type_id tinyint, user_type_id int, max_length smallint, precision tinyint, scale tinyint, is_nullable bit, is_identity bit",
-    ["syscolumns"] = "id int, name nvarchar(128), colid smallint, xtype tinyint, length smallint, isnullable int",
     ["sys.types"] = "name nvarchar(128), system_type_id tinyint, user_type_id int, schema_id int, max_length smallint, precision tinyint, scale tinyint, is_nullable bit, is_user_defined bit",
-    ["sys.schemas"] = "name nvarchar(128), schema_id int, principal_id int",
     ["sys.databases"] = "name nvarchar(128), database_id int, create_date datetime, compatibility_level tinyint, collation_name nvarchar(128), state tinyint, state_desc nvarchar(60), is_read_only bit, snapshot_isolation_state tinyint, snapshot_isolation_state_desc nvarchar(60), recovery_model tinyint, recovery_model_desc nvarchar(60), user_access tinyint, user_access_desc nvarchar(60)",
     ["sys.database_files"] = "file_id int, type tinyint, type_desc nvarchar(60), name nvarchar(128), physical_name nvarchar(260), state tinyint, state_desc nvarchar(60), size int",
     ["sys.master_files"] = "database_id int, file_id int, type tinyint, type_desc nvarchar(60), name nvarchar(128), physical_name nvarchar(260), state tinyint, state_desc nvarchar(60), size int",
     ["sysdatabases"] = "name nvarchar(128), dbid smallint, crdate datetime, cmptlevel tinyint, filename nvarchar(260)",
-    ["information_schema.tables"] = ColCols + ", TABLE_TYPE varchar(10)",
-    ["information_schema.columns"] = ColCols + ", COLUMN_NAME nvarchar(128), ORDINAL_POSITION int, COLUMN_DEFAULT nvarchar(4000), IS_NULLABLE varchar(3), DATA_TYPE nvarchar(128), CHARACTER_MAXIMUM_LENGTH int, NUMERIC_PRECISION tinyint, NUMERIC_SCALE int",
   };
   // SQL Server's system types with their documented ids and sizes.
   static readonly (string name, int id, int uid, int len, int prec, int scale)[] Types = {
@@ -377,7 +368,6 @@ partial class Session {
         return dbs.SelectMany(d => new[] { new object[] { d.id, 1, 0, "ROWS", d.name, d.path, 0, "ONLINE", (int)(new FileInfo(d.path).Length / 8192) },
           new object[] { d.id, 2, 1, "LOG", d.name + "_log", d.path + "-wal", 0, "ONLINE", File.Exists(d.path + "-wal") ? (int)(new FileInfo(d.path + "-wal").Length / 8192) : 0 } });
       case "sysdatabases": return dbs.Select(d => new object[] { d.name, d.id, d.created, 150, d.path });
-      case "sys.schemas": return new[] { new object[] { "dbo", 1, 1 }, new object[] { "INFORMATION_SCHEMA", 3, 3 }, new object[] { "sys", 4, 4 } };
       case "sys.types": return Types.Select(x => new object[] { x.name, x.id, x.uid, 4, x.len, x.prec, x.scale, 1, 0 });
     }
     var alias = db.Equals(Db, OIC) ? "main" : Attach(db);
@@ -389,7 +379,6 @@ partial class Session {
       case "sys.objects" or "sys.tables" or "sys.views" or "sys.procedures":
         return objs.Where(o => want == null || (string)o[2] == want).Select(o => new object[] { o[1], o[0], null, 1, 0, o[2], Desc(o[2]), me.created, me.created, 0 });
       case "sysobjects": return objs.Select(o => new object[] { o[1], o[0], o[2], 1, o[2], me.created, 0 });
-      case "information_schema.tables": return objs.Where(o => (string)o[2] != "P").Select(o => new object[] { db, "dbo", o[1], (string)o[2] == "U" ? "BASE TABLE" : "VIEW" });
     }
     var list = new List<object[]>();
     foreach (var o in objs.Where(o => (string)o[2] != "P"))
@@ -400,10 +389,7 @@ partial class Session {
         int wide = tn.StartsWith('n') ? 2 : 1, len = tn.EndsWith("char") || tn.EndsWith("binary") ? (a < 0 ? -1 : wide * Math.Max(a, 1)) : ty.len;
         bool dec = tn is "decimal" or "numeric"; int prec = dec ? (a == 0 ? 18 : a) : ty.prec, scale = dec ? b : ty.scale;
         long colid = (long)col[0] + 1; bool nullable = (long)col[3] == 0 && (long)col[5] == 0;
-        list.Add(view switch {
-          "sys.columns" => new object[] { o[0], col[1], colid, ty.id, ty.uid, len, prec, scale, nullable ? 1 : 0, ident ? 1 : 0 },
-          "syscolumns" => new object[] { o[0], col[1], colid, ty.id, len, nullable ? 1 : 0 },
-          _ => new object[] { db, "dbo", o[1], col[1], colid, col[4], nullable ? "YES" : "NO", ty.name, len == ty.len && !tn.EndsWith("char") ? null : len < 0 ? -1 : len / wide, prec == 0 ? null : prec, prec == 0 ? null : scale } });
+        list.Add(new object[] { o[0], col[1], colid, ty.id, ty.uid, len, prec, scale, nullable ? 1 : 0, ident ? 1 : 0 }); // sys.columns
       }
     return list;
   }

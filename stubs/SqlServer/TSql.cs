@@ -22,7 +22,6 @@ abstract class Node { }
 class Stmt : Node { public List<Tok> T; public Stmt(List<Tok> t) { T = t; } }
 class Block : Node { public List<Node> Body = new(); }
 class IfNode : Node { public List<Tok> Cond; public Node Then, Else; public bool Loop; }
-class TryNode : Node { public Node Try, Catch; }
 
 static class TSql {
   public static List<Tok> Tokens(string s) {
@@ -94,20 +93,15 @@ static class TSql {
       if (!n.Loop && q < t.Count && t[q].Is("else")) { p = q + 1; n.Else = Statement(t, ref p); }
       return n;
     }
-    if (x.Is("begin") && p + 1 < t.Count && t[p + 1].Is("try")) {
-      p += 2; var tr = new TryNode { Try = Until(t, ref p, "try") };
-      if (!(p + 1 < t.Count && t[p].Is("begin") && t[p + 1].Is("catch"))) throw new SqlError(102, "Incorrect syntax near 'END TRY'.");
-      p += 2; tr.Catch = Until(t, ref p, "catch"); return tr;
-    }
-    if (x.Is("begin") && !(p + 1 < t.Count && t[p + 1].Is("tran", "transaction", "distributed"))) { p++; return Until(t, ref p, null); }
+    if (x.Is("begin") && !(p + 1 < t.Count && t[p + 1].Is("tran", "transaction", "distributed"))) { p++; return Until(t, ref p); }
     return Simple(t, ref p);
   }
-  static Block Until(List<Tok> t, ref int p, string word) {
+  static Block Until(List<Tok> t, ref int p) {
     var b = new Block();
     while (true) {
       while (p < t.Count && t[p].Sym(";")) p++;
       if (p >= t.Count) throw new SqlError(102, "Incorrect syntax near the end of the batch; END expected.");
-      if (t[p].Is("end") && (word == null || (p + 1 < t.Count && t[p + 1].Is(word)))) { p += word == null ? 1 : 2; return b; }
+      if (t[p].Is("end")) { p++; return b; }
       b.Body.Add(Statement(t, ref p));
     }
   }
@@ -151,7 +145,7 @@ class Rewriter {
     "primary", "key", "references", "check", "unique", "constraint", "table", "create", "drop", "alter", "add", "if", "return", "except", "intersect" };
   static readonly HashSet<string> DateFns = new(StringComparer.OrdinalIgnoreCase) { "dateadd", "datediff", "datepart", "datename" };
   static readonly HashSet<string> Catalog = new(StringComparer.OrdinalIgnoreCase) {
-    "objects", "tables", "views", "procedures", "columns", "types", "databases", "schemas", "sysobjects", "sysdatabases", "syscolumns", "database_files", "master_files" };
+    "objects", "tables", "views", "procedures", "columns", "types", "databases", "sysobjects", "sysdatabases", "database_files", "master_files" };
   // T-SQL functions whose SQLite name differs; the rest are SQLite's own or registered by Functions under their T-SQL name.
   public static readonly Dictionary<string, string> Renamed = new(StringComparer.OrdinalIgnoreCase) {
     ["isnull"] = "ifnull", ["scope_identity"] = "@@identity" };
@@ -203,8 +197,7 @@ class Rewriter {
 
   static bool Cmp(Tok x) => x.K == K.Sym && x.T is "=" or "<>" or "!=" or "<" or ">" or "<=" or ">=" || x.Is("between");
   Tok Variable(Tok x) {
-    var name = x.T switch { "@@identity" or "@@rowcount" or "@@trancount" or "@@error" or "@@version" or "@@spid" or "@@servername" => "@__" + x.T[2..], _ => x.T };
-    if (ses.TableVar(x.T)) return new(K.Quoted, x.T);
+    var name = x.T switch { "@@identity" or "@@rowcount" or "@@trancount" or "@@error" or "@@version" => "@__" + x.T[2..], _ => x.T };
     Vars.Add(name); return new(K.Var, name);
   }
 
@@ -236,7 +229,7 @@ class Rewriter {
     }
     foreach (var pp in parts) Names.Add(pp);
     bool Schema(string s) => s == "" || s.Equals("dbo", StringComparison.OrdinalIgnoreCase);
-    bool Sys(string s) => s.Equals("sys", StringComparison.OrdinalIgnoreCase) || s.Equals("information_schema", StringComparison.OrdinalIgnoreCase);
+    bool Sys(string s) => s.Equals("sys", StringComparison.OrdinalIgnoreCase);
     string db = null, obj; List<string> rest;
     if (parts.Count == 1) { obj = parts[0]; rest = new(); if (obj.Equals("sysdatabases", StringComparison.OrdinalIgnoreCase)) db = "master"; }
     else if (parts.Count == 2) {
@@ -246,7 +239,7 @@ class Rewriter {
     else { db = parts[0]; obj = Sys(parts[1]) ? parts[1] + "." + parts[2] : parts[2]; rest = parts.Skip(3).ToList(); if (!Schema(parts[1]) && !Sys(parts[1])) throw new SqlError(208, $"Invalid object name '{string.Join(".", parts)}'."); }
     if (db != null && obj.StartsWith('#')) db = null; // tempdb..#t
     bool isFn = k < b && t[k].Sym("(") && !Sys(obj) ;
-    var view = obj.StartsWith("sys.", StringComparison.OrdinalIgnoreCase) || obj.StartsWith("information_schema.", StringComparison.OrdinalIgnoreCase) ? obj.ToLowerInvariant()
+    var view = obj.StartsWith("sys.", StringComparison.OrdinalIgnoreCase) ? obj.ToLowerInvariant()
       : Catalog.Contains(obj) && obj.StartsWith("sys", StringComparison.OrdinalIgnoreCase) && !isFn ? obj.ToLowerInvariant() : null;
     if (view != null && !ses.CatalogKnown(view)) throw new SqlError(208, $"Invalid object name '{string.Join(".", parts)}'.");
     if (view != null) {

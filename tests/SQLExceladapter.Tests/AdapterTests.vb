@@ -61,8 +61,8 @@ Public Class AdapterTests
             f = Book("stock" & ext, "Stock", {"Item", "Qty", "Sold"}, {"Tea", 2.5, New Date(2024, 3, 14)}, {"Scone", Nothing, New Date(2024, 3, 15)})
             Assert.True(adapter.ExportExceltoSQL("tmp_stock", f, "Stock"))
             Assert.Equal({"Tea|2.5|" & CStr(New Date(2024, 3, 14)) & "|1", "Scone||" & CStr(New Date(2024, 3, 15)) & "|2"}, Rows("SELECT * FROM tmp_stock ORDER BY tmp_rowid"))
-            Assert.Equal({"Item|nvarchar|4000", "Qty|nvarchar|4000", "Sold|nvarchar|4000", "tmp_rowid|int|"},
-                         Rows("SELECT COLUMN_NAME, DATA_TYPE, CHARACTER_MAXIMUM_LENGTH FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = 'tmp_stock' ORDER BY ORDINAL_POSITION"))
+            Assert.Equal({"Item|nvarchar|8000", "Qty|nvarchar|8000", "Sold|nvarchar|8000", "tmp_rowid|int|4"},
+                         Rows("SELECT c.name, t.name, c.max_length FROM sys.columns c JOIN sys.types t ON t.user_type_id = c.user_type_id WHERE c.object_id = OBJECT_ID(N'[dbo].[tmp_stock]') ORDER BY c.column_id"))
         Next
         Assert.False(adapter.ExportExceltoSQL("tmp_stock", f, "NoSuchSheet"))
         Assert.Contains("The NoSuchSheet sheet is not available in the excel file", LastLog())

@@ -65,7 +65,7 @@ public class CreateLovTests : IDisposable
             var cols = form.grdData.DisplayLayout.Bands[0].Columns;
             Assert.Equal(ColumnStyle.DropDownList, cols["CITY"].Style);
             Assert.Equal(new[] { "KA Karnataka" }, ((ValueList)cols["STATE"].ValueList).ValueListItems.Select(i => i.DataValue + " " + i.DisplayText));
-            Assert.Equal(new[] { "2 Bangalore", "1 Mysore", "0 (none)" }, ((ValueList)cols["CITY"].ValueList).ValueListItems.Select(i => i.DataValue + " " + i.DisplayText));
+            Assert.Equal(new[] { "0 (none)", "2 Bangalore", "1 Mysore" }, ((ValueList)cols["CITY"].ValueList).ValueListItems.Select(i => i.DataValue + " " + i.DisplayText));
         }
     }
 }
