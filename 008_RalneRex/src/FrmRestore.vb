@@ -623,7 +623,7 @@ Public Class FrmRestore
 
             node_db = config_xml.SelectNodes("/dbbackup/databases")
             For Each node In node_db.Item(0).ChildNodes
-                TotNoOfDB = TotNoOfDB + 1
+                If Trim(node.InnerText) <> "" Then TotNoOfDB = TotNoOfDB + 1
             Next
 
             Fprimary = LastPrmFullBackupPath

@@ -91,11 +91,22 @@ Namespace Infragistics.Win.Misc
                 Return _outer
             End Get
             Set(v As UIElementBorderStyle)
-                _outer = v : BorderStyle = ToBorder(v)
+                _outer = v
+                Invalidate()
             End Set
         End Property
         Public Property BorderStyleInner As UIElementBorderStyle
         Public Property UseAppStyling As Boolean = True
+        ''' <summary>The outer border is painted, so a change (a hover) only repaints: setting the Label's BorderStyle would recreate its window under the mouse.</summary>
+        Protected Overrides Sub OnPaint(e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            Select Case ToBorder(_outer)
+                Case BorderStyle.FixedSingle
+                    ControlPaint.DrawBorder(e.Graphics, ClientRectangle, SystemColors.WindowFrame, ButtonBorderStyle.Solid)
+                Case BorderStyle.Fixed3D
+                    ControlPaint.DrawBorder3D(e.Graphics, ClientRectangle, Border3DStyle.Sunken)
+            End Select
+        End Sub
     End Class
 
     Public Class UltraPanel
@@ -104,6 +115,11 @@ Namespace Infragistics.Win.Misc
         Private ReadOnly _app As New AppSlot(Sub() Appearance.ApplyTo(Me))
         Public Sub New()
             Controls.Add(ClientArea)
+        End Sub
+        ''' <summary>The client area takes the panel's size at once, not at the next layout, so the children the designer anchors in it keep their places.</summary>
+        Protected Overrides Sub OnSizeChanged(e As EventArgs)
+            If ClientArea IsNot Nothing Then ClientArea.Bounds = DisplayRectangle
+            MyBase.OnSizeChanged(e)
         End Sub
         Public Property Appearance As AppearanceBase
             Get

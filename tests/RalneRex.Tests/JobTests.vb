@@ -107,23 +107,40 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub RestoreWizardLoadsTheLastFullSetAndChecksItsHeaders()
+    Public Sub RestoreWizardRestoresTheLastFullAndDifferentialSets()
         LoadConfig(Now.ToString())
-        Dim dir = Directory.CreateDirectory(Path.Combine(Root, "set", "Full Backup")).FullName & "\"
-        Dim files As New List(Of String)
+        ' The default configuration's blank database (AuditDB empty in localdata.ini).
+        config_xml.SelectSingleNode("/dbbackup/databases").AppendChild(config_xml.CreateElement("db"))
+        Dim pos As New classConnection("RPOS7")
+        pos.ExecuteQry("insert into MED_SEQ_MAST values ('FULL', 1)", True)
+        Dim full = Directory.CreateDirectory(Path.Combine(Root, "set", "Full Backup")).FullName & "\"
+        Dim diff = Directory.CreateDirectory(Path.Combine(Root, "set", "Diff Backup", "1")).FullName & "\"
+        Dim fulls As New List(Of String)
+        Dim diffs As New List(Of String)
         For Each db In {"RPOS7", "RPOS7ACC"}
-            files.Add(dir & db & "_Full_Backup.BAK")
-            masterCon.ExecuteQry("BACKUP DATABASE " & db & " TO DISK = '" & files.Last & "' WITH NAME = 'RAFB" & db & "'", True)
+            fulls.Add(full & db & "_Full_Backup.BAK")
+            masterCon.ExecuteQry("BACKUP DATABASE " & db & " TO DISK = '" & fulls.Last & "' WITH NAME = 'RAFB" & db & "'", True)
         Next
-        LastPrmFullBackupPath = dir
-        LastFullBackupFiles = String.Join(",", files)
+        pos.ExecuteQry("insert into MED_SEQ_MAST values ('DIFF', 2)", True)
+        For Each db In {"RPOS7", "RPOS7ACC"}
+            diffs.Add(diff & db & "_Diff_Backup.BAK")
+            masterCon.ExecuteQry("BACKUP DATABASE " & db & " TO DISK = '" & diffs.Last & "' WITH DIFFERENTIAL", True)
+        Next
+        pos.ExecuteQry("insert into MED_SEQ_MAST values ('LATER', 3)", True)
+        LastPrmFullBackupPath = full
+        LastFullBackupFiles = String.Join(",", fulls)
+        LastDiffBackupFiles = String.Join(",", diffs)
+        ' After the restore the program starts a new full backup, whose threads report to the running FrmMain.
+        Dim running = Main
+        ' Windows' net, which restarts the SQL service, is the stand-in here.
+        Dim path0 = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", Path.Combine(Repo.Root(), "stubs", "net") & Path.PathSeparator & path0)
         Using f As New FrmRestore()
             f.Show()
             Handler(f, "FrmRestore_Activated")
-            Assert.Equal({"Full backup files", "RPOS7", "RPOS7ACC"}, Enumerable.Range(0, f.GrdDb.Rows.Count).Select(Function(i) CStr(f.GrdDb.Rows(i).Cells("DataBase").Value)))
-            Assert.True(f.CheckFileHeader())
+            Assert.Equal({"Full backup files", "RPOS7", "RPOS7ACC", "Diff backup files", "RPOS7", "RPOS7ACC"}, Enumerable.Range(0, f.GrdDb.Rows.Count).Select(Function(i) CStr(f.GrdDb.Rows(i).Cells("DataBase").Value)))
             Assert.True(f.ChkConfirm.Enabled)
-            ' Both confirmations answered Yes: here "net stop" of the SQL service fails and the restore ends on the code's own message.
+            ' Both confirmations answered Yes.
             Using answer As New Timer With {.Interval = 100, .Enabled = True}
                 AddHandler answer.Tick, Sub()
                                             For Each m In Application.OpenForms.OfType(Of Form)().Where(Function(x) x.Modal).ToList()
@@ -132,9 +149,12 @@ Public Class JobTests
                                         End Sub
                 Handler(f, "btnRestore_Click")
             End Using
-            Assert.False(IsRestoreInProgress)
-            Assert.Contains("Stopping SQL Service....", File.ReadAllText(Path.Combine(Binn, "ADB_logs", "ADB.log")))
+            Environment.SetEnvironmentVariable("PATH", path0)
+            Assert.Equal("Restored succesfully", f.lblstatusmsg.Text)
         End Using
+        Assert.Equal("FULL,DIFF,", pos.QryArrValues("select msqm_tran_type from MED_SEQ_MAST order by msqm_tran_slno"))
+        Assert.Equal("ONLINE", masterCon.GetValueFromTbl("select DATABASEPROPERTYEX('RPOS7', 'Status')", True))
+        Assert.True(PumpUntil(Function() Not IsBackupInProgress))
     End Sub
 
     <Fact>
