@@ -87,8 +87,6 @@ Namespace Infragistics.Win.UltraWinEditors
             End Set
         End Property
         Public Property DisplayStyle As EmbeddableElementDisplayStyle
-        Public Property UseFlatMode As DefaultableBoolean
-        Public Property UseAppStyling As Boolean = True
 
         ''' <summary>Empties the editor: no items, no data source, no text.</summary>
         Public Sub Clear()
@@ -198,8 +196,6 @@ Namespace Infragistics.Win.UltraWinEditors
             End Set
         End Property
         Public Property UseFlatMode As DefaultableBoolean
-        Public Property UseAppStyling As Boolean = True
-        Public Property DisplayStyle As EmbeddableElementDisplayStyle
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
         Public Sub EndInit() Implements ISupportInitialize.EndInit

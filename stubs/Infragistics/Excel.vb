@@ -77,9 +77,6 @@ Namespace Infragistics.Excel
         Public Function Add(name As String) As Worksheet
             Return New Worksheet(_wb, _wb.Book.CreateSheet(name))
         End Function
-        Public Function Exists(name As String) As Boolean
-            Return _wb.Book.GetSheet(name) IsNot Nothing
-        End Function
         Public Function GetEnumerator() As IEnumerator(Of Worksheet) Implements IEnumerable(Of Worksheet).GetEnumerator
             Return Enumerable.Range(0, Count).Select(Function(i) Item(i)).GetEnumerator()
         End Function
@@ -97,11 +94,6 @@ Namespace Infragistics.Excel
         Public ReadOnly Property Name As String
             Get
                 Return Sheet.SheetName
-            End Get
-        End Property
-        Public ReadOnly Property Workbook As Workbook
-            Get
-                Return Book
             End Get
         End Property
     End Class

@@ -2,47 +2,39 @@
 Imports Infragistics.Win
 
 Namespace Infragistics.Win.UltraWinGrid
-    Public Enum Activation : AllowEdit : ActivateOnly : NoEdit : Disabled : End Enum
-    Public Enum AllowAddNew : [Default] : Yes : No : TemplateOnBottom : TemplateOnTop : End Enum
-    Public Enum AllowColMoving : [Default] : NotAllowed : WithinBand : WithinGroup : End Enum
-    Public Enum AutoFitStyle : None : ResizeAllColumns : ExtendLastColumn : End Enum
+    Public Enum Activation : AllowEdit : NoEdit : End Enum
+    Public Enum AllowAddNew : [Default] : Yes : End Enum
+    Public Enum AllowColMoving : [Default] : NotAllowed : End Enum
+    Public Enum AutoFitStyle : None : ExtendLastColumn : End Enum
     Public Enum CellClickAction : [Default] : Edit : RowSelect : CellSelect : EditAndSelectText : End Enum
-    Public Enum ColumnAutoSizeMode : [Default] : None : VisibleRows : SiblingRowsOnly : AllRowsInBand : End Enum
-    Public Enum ColumnStyle : [Default] : Edit : EditButton : CheckBox : TriStateCheckBox : DropDown : DropDownList : DropDownValidate : Button : Currency : [Date] : DateTime : DateTimeNonNegative : Time : TimeWithSpinButtons : [Integer] : [Double] : End Enum
+    Public Enum ColumnAutoSizeMode : [Default] : AllRowsInBand : End Enum
+    Public Enum ColumnStyle : [Default] : CheckBox : DropDownList : Currency : [Date] : DateTime : DateTimeNonNegative : TimeWithSpinButtons : End Enum
     Public Enum EmptyRowStyle : AlignWithDataRows : ExtendFirstCell : HideRowSelector : PrefixWithEmptyCell : End Enum
-    Public Enum FilterUIType : [Default] : HeaderIcons : FilterRow : End Enum
-    Public Enum HeaderCheckBoxVisibility : [Default] : Never : Always : WhenUsingCheckEditor : End Enum
-    Public Enum HeaderClickAction : [Default] : [Select] : SortSingle : SortMulti : ExternalSortSingle : ExternalSortMulti : End Enum
-    Public Enum PerformAutoSizeType : None : VisibleRows : AllRowsInBand : End Enum
-    Public Enum RowConnectorStyle : [Default] : None : Dotted : Dashed : Solid : Inset : Raised : End Enum
-    Public Enum RowSelectorHeaderStyle : [Default] : None : ExtendFirstColumn : SeparateElement : ColumnChooserButton : End Enum
-    Public Enum RowSizing : [Default] : Fixed : Free : Sychronized : AutoFixed : AutoFree : End Enum
+    Public Enum FilterUIType : [Default] : FilterRow : End Enum
+    Public Enum HeaderCheckBoxVisibility : [Default] : Always : WhenUsingCheckEditor : End Enum
+    Public Enum HeaderClickAction : [Default] : [Select] : SortSingle : SortMulti : End Enum
+    Public Enum PerformAutoSizeType : None : VisibleRows : End Enum
+    Public Enum RowConnectorStyle : [Default] : None : End Enum
+    Public Enum RowSelectorHeaderStyle : [Default] : SeparateElement : End Enum
+    Public Enum RowSizing : [Default] : AutoFree : End Enum
     Public Enum ScrollBounds : ScrollToLastItem : ScrollToFill : End Enum
     Public Enum ScrollStyle : Deferred : Immediate : End Enum
-    Public Enum Scrollbars : [Default] : None : Horizontal : Vertical : Both : Automatic : End Enum
-    <Flags> Public Enum SummaryDisplayAreas : [Default] = 0 : None = 1 : Top = 2 : TopFixed = 4 : Bottom = 8 : BottomFixed = 16 : InGroupByRows = 32 : GroupByRowsFooter = 64 : End Enum
-    Public Enum SummaryPosition : [Default] : Left : Center : Right : UseSummaryPositionColumn : End Enum
-    Public Enum SummaryType : Average : Count : Formula : Maximum : Minimum : Sum : Custom : End Enum
-    Public Enum TabNavigation : NextCell : NextControl : NextControlOnLastCell : End Enum
+    Public Enum Scrollbars : [Default] : None : Horizontal : Vertical : Both : End Enum
+    <Flags> Public Enum SummaryDisplayAreas : [Default] = 0 : None = 1 : InGroupByRows = 32 : End Enum
+    Public Enum SummaryPosition : [Default] : Left : Right : End Enum
+    Public Enum SummaryType : Average : Minimum : Sum : End Enum
+    Public Enum TabNavigation : NextCell : NextControl : End Enum
     Public Enum ViewStyle : SingleBand : MultiBand : End Enum
-    Public Enum ViewStyleBand : Vertical : Horizontal : OutlookGroupBy : End Enum
+    Public Enum ViewStyleBand : Vertical : OutlookGroupBy : End Enum
     Public Enum UltraGridAction
         AcceptRowChanges
         AutoFitColumns
-        AboveCell
         BelowCell
         BelowFromCell
         EnterEditMode
         ExitEditMode
-        FirstCellInRow
         FirstColInGroup
         FirstRowInBlock
-        FirstRowInGrid
-        LastRowInGrid
-        NextCell
-        NextRow
-        PrevCell
-        PrevRow
         ToggleCheck
         ToggleFilterRowOff
         Update
@@ -192,11 +184,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub New(band As UltraGridBand, p As PropertyDescriptor)
             Me.Band = band : Prop = p : Key = p.Name : Header.Col = Me
         End Sub
-        Public ReadOnly Property Index As Integer
-            Get
-                Return Band.Columns.IndexOf(Me)
-            End Get
-        End Property
         ''' <summary>The grid view column shown for this one, when the view has made it.</summary>
         Friend ReadOnly Property ViewColumn As DataGridViewColumn
             Get
@@ -258,7 +245,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If _width > 0 AndAlso c.Width <> _width Then c.Width = _width
             If c.HeaderText <> Header.Caption Then c.HeaderText = Header.Caption
             If _format IsNot Nothing AndAlso c.DefaultCellStyle.Format <> _format Then c.DefaultCellStyle.Format = _format
-            Dim ro = _activation = Activation.NoEdit OrElse _activation = Activation.Disabled
+            Dim ro = _activation = Activation.NoEdit
             If c.ReadOnly <> ro AndAlso Not c.DataGridView.ReadOnly Then c.ReadOnly = ro
         End Sub
         Public Overrides Function ToString() As String
@@ -276,9 +263,6 @@ Namespace Infragistics.Win.UltraWinGrid
                 Throw New ArgumentException("Key not found: " & key, NameOf(key))
             End Get
         End Property
-        Public Function Exists(key As String) As Boolean
-            Return Me.Any(Function(c) String.Equals(c.Key, key, StringComparison.OrdinalIgnoreCase))
-        End Function
     End Class
 
     Public Class SummarySettings
@@ -286,7 +270,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property SourceColumn As UltraGridColumn
         Public Property SummaryPosition As SummaryPosition
         Public Property SummaryDisplayArea As SummaryDisplayAreas
-        Public Property Key As String
     End Class
 
     Public Class SummarySettingsCollection
@@ -309,11 +292,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Sub New(key As String, parentColumn As Integer)
             Me.Key = key
         End Sub
-        Public ReadOnly Property Index As Integer
-            Get
-                Return 0
-            End Get
-        End Property
     End Class
 
     Public Class BandsCollection
@@ -470,11 +448,6 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return Cell(column)
             End Get
         End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _row.Grid.Band.Columns.Count
-            End Get
-        End Property
         Private Function Cell(c As UltraGridColumn) As UltraGridCell
             Dim x As UltraGridCell = Nothing
             If Not _cells.TryGetValue(c, x) Then x = New UltraGridCell(_row, c) : _cells(c) = x
@@ -510,11 +483,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Public ReadOnly Property Index As Integer
             Get
                 Return Grid.IndexOfItem(ListObject)
-            End Get
-        End Property
-        Public ReadOnly Property Band As UltraGridBand
-            Get
-                Return Grid.Band
             End Get
         End Property
         Public Function GetCellValue(column As Object) As Object
@@ -561,21 +529,13 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub New(rows As RowsCollection, s As SummarySettings)
             _rows = rows : _s = s
         End Sub
-        Public ReadOnly Property SummarySettings As SummarySettings
-            Get
-                Return _s
-            End Get
-        End Property
         ''' <summary>The summary computed over the rows' values of the source column.</summary>
         Public ReadOnly Property Value As Object
             Get
                 Dim vals = _rows.Select(Function(r) r.Cells(_s.SourceColumn).Value).Where(Function(v) v IsNot Nothing AndAlso Not IsDBNull(v)).ToList()
                 Select Case _s.SummaryType
-                    Case SummaryType.Count : Return vals.Count
                     Case SummaryType.Sum : Return vals.Sum(Function(v) Convert.ToDecimal(v))
-                    Case SummaryType.Average : Return If(vals.Count = 0, CObj(DBNull.Value), vals.Average(Function(v) Convert.ToDecimal(v)))
                     Case SummaryType.Minimum : Return If(vals.Count = 0, DBNull.Value, vals.Min())
-                    Case SummaryType.Maximum : Return If(vals.Count = 0, DBNull.Value, vals.Max())
                 End Select
                 Return DBNull.Value
             End Get
@@ -590,11 +550,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Default Public ReadOnly Property Item(index As Integer) As SummaryValue
             Get
                 Return New SummaryValue(_rows, _rows.Grid.Band.Summaries(index))
-            End Get
-        End Property
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _rows.Grid.Band.Summaries.Count
             End Get
         End Property
     End Class
@@ -629,22 +584,12 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return New UltraGridFilterCell(_grid, _grid.Band.Columns(index))
             End Get
         End Property
-        Default Public ReadOnly Property Item(key As String) As UltraGridFilterCell
-            Get
-                Return New UltraGridFilterCell(_grid, _grid.Band.Columns(key))
-            End Get
-        End Property
     End Class
     Public Class UltraGridFilterCell
         Private ReadOnly _grid As UltraGridBase, _col As UltraGridColumn
         Friend Sub New(grid As UltraGridBase, col As UltraGridColumn)
             _grid = grid : _col = col
         End Sub
-        Public ReadOnly Property Column As UltraGridColumn
-            Get
-                Return _col
-            End Get
-        End Property
         Public Sub Activate()
             _grid.ActivateFilter(_col)
         End Sub
@@ -883,7 +828,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If Not alt.BackColor.IsEmpty AndAlso View.AlternatingRowsDefaultCellStyle.BackColor <> alt.BackColor Then View.AlternatingRowsDefaultCellStyle.BackColor = alt.BackColor
             Dim vis = View.Columns.Cast(Of DataGridViewColumn)().Where(Function(c) c.Visible).OrderBy(Function(c) c.DisplayIndex).LastOrDefault()
             For Each c As DataGridViewColumn In View.Columns
-                Dim m = If(L.AutoFitStyle = AutoFitStyle.ResizeAllColumns OrElse (L.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso c Is vis), DataGridViewAutoSizeColumnMode.Fill, DataGridViewAutoSizeColumnMode.NotSet)
+                Dim m = If((L.AutoFitStyle = AutoFitStyle.ExtendLastColumn AndAlso c Is vis), DataGridViewAutoSizeColumnMode.Fill, DataGridViewAutoSizeColumnMode.NotSet)
                 If c.AutoSizeMode <> m AndAlso c.Visible Then c.AutoSizeMode = m
                 Dim so = If(L.Resolve(Function(o) o.HeaderClickAction) = HeaderClickAction.Select, DataGridViewColumnSortMode.NotSortable, DataGridViewColumnSortMode.Automatic)
                 If c.SortMode <> so AndAlso Not TypeOf c Is DataGridViewCheckBoxColumn Then c.SortMode = so
@@ -1013,13 +958,10 @@ Namespace Infragistics.Win.UltraWinGrid
                 Case UltraGridAction.EnterEditMode : Return View.BeginEdit(True)
                 Case UltraGridAction.Update, UltraGridAction.AcceptRowChanges : UpdateData() : Return True
                 Case UltraGridAction.AutoFitColumns : View.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells) : Return True
-                Case UltraGridAction.FirstRowInBlock, UltraGridAction.FirstRowInGrid
+                Case UltraGridAction.FirstRowInBlock
                     If Rows.Count = 0 Then Return False
                     ActivateCell(0, ColumnFor(Math.Max(0, p.X))) : Return True
-                Case UltraGridAction.LastRowInGrid
-                    If Rows.Count = 0 Then Return False
-                    ActivateCell(Rows.Count - 1, ColumnFor(Math.Max(0, p.X))) : Return True
-                Case UltraGridAction.BelowCell, UltraGridAction.BelowFromCell, UltraGridAction.NextRow
+                Case UltraGridAction.BelowCell, UltraGridAction.BelowFromCell
                     If _filterFocused OrElse (_filter IsNot Nothing AndAlso _filter.ContainsFocus) Then
                         Dim fc = If(_filter.CurrentCell Is Nothing, Nothing, Band.Columns.FirstOrDefault(Function(c) c.Key = _filter.CurrentCell.OwningColumn.Name))
                         If Rows.Count = 0 Then Return False
@@ -1027,10 +969,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     End If
                     If p.Y + 1 >= Rows.Count Then Return False
                     ActivateCell(p.Y + 1, ColumnFor(p.X)) : Return True
-                Case UltraGridAction.AboveCell, UltraGridAction.PrevRow
-                    If p.Y <= 0 Then Return False
-                    ActivateCell(p.Y - 1, ColumnFor(p.X)) : Return True
-                Case UltraGridAction.FirstColInGroup, UltraGridAction.FirstCellInRow
+                Case UltraGridAction.FirstColInGroup
                     If p.Y < 0 Then Return False
                     ActivateCell(p.Y, Nothing) : Return True
                 Case UltraGridAction.ToggleFilterRowOff

@@ -51,9 +51,9 @@ End Namespace
 
 Namespace Infragistics.Win.Misc
     Public Enum DesktopAlertStyle : [Default] : Office2007 : WindowsLive : End Enum
-    Public Enum MultipleWindowDisplayStyle : [Default] : Cascaded : Tiled : End Enum
-    Public Enum AnimationSpeed : [Default] : Slow : Medium : Fast : End Enum
-    Public Enum AnimationScrollDirection : [Default] : Automatic : LeftToRight : RightToLeft : TopToBottom : BottomToTop : End Enum
+    Public Enum MultipleWindowDisplayStyle : [Default] : Cascaded : End Enum
+    Public Enum AnimationSpeed : [Default] : Fast : End Enum
+    Public Enum AnimationScrollDirection : [Default] : LeftToRight : End Enum
 
     Public Class UltraButton
         Inherits Button
@@ -70,7 +70,6 @@ Namespace Infragistics.Win.Misc
         Public Property ButtonStyle As UIElementButtonStyle
         Public Property UseFlatMode As DefaultableBoolean
         Public Property UseOsThemes As DefaultableBoolean
-        Public Property UseAppStyling As Boolean = True
         Public Property ShowFocusRect As Boolean = True
     End Class
 
@@ -212,7 +211,7 @@ Namespace Infragistics.Win.Misc
             End If
             w.Controls.Add(txt) : w.Controls.Add(cap) : txt.BringToFront()
             Dim area = Screen.PrimaryScreen.WorkingArea
-            Dim n = If(MultipleWindowDisplayStyle = MultipleWindowDisplayStyle.Tiled, _open.Count * w.Height, _open.Count * 24)
+            Dim n = _open.Count * 24
             w.Location = New Point(area.Right - w.Width - 8, Math.Max(area.Top, area.Bottom - w.Height - 8 - n))
             AddHandler cap.Click, Sub() w.Close()
             AddHandler txt.Click, Sub() w.Close()

@@ -20,7 +20,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Property Key As String
         Public Property TabPage As UltraTabPageControl
         Public Property FixedWidth As Integer
-        Public Property Tag As Object
         Public Property Text As String
             Get
                 Return _text
@@ -29,11 +28,6 @@ Namespace Infragistics.Win.UltraWinTabControl
                 _text = v
                 If Owner IsNot Nothing Then Owner.Refresh()
             End Set
-        End Property
-        Public ReadOnly Property Index As Integer
-            Get
-                Return If(Owner Is Nothing, -1, Owner.Tabs.IndexOf(Me))
-            End Get
         End Property
         Public Property Selected As Boolean
             Get
@@ -54,11 +48,6 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Sub AddRange(tabs As UltraTab())
             For Each t In tabs : Add(t) : Next
         End Sub
-        Default Public Overloads ReadOnly Property Item(key As String) As UltraTab
-            Get
-                Return Me.FirstOrDefault(Function(t) t.Key = key)
-            End Get
-        End Property
         Protected Overrides Sub InsertItem(index As Integer, item As UltraTab)
             item.Owner = _owner : MyBase.InsertItem(index, item) : _owner.TabsChanged()
         End Sub

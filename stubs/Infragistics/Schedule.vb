@@ -3,13 +3,13 @@ Imports Infragistics.Win
 
 Namespace Infragistics.Win.UltraWinSchedule
     Public Enum DayViewGroupingStyle : None : DateWithinOwner : OwnerWithinDate : End Enum
-    Public Enum FirstDayOfWeek : [Default] : Sunday : Monday : Tuesday : Wednesday : Thursday : Friday : Saturday : End Enum
+    Public Enum FirstDayOfWeek : [Default] : Sunday : End Enum
     Public Enum MonthOrientation : DownThenAcross : AcrossThenDown : End Enum
     Public Enum OwnerDisplayStyle : Merged : Separate : End Enum
-    Public Enum PropertyIds : Appointments : Notes : Owners : ActiveDay : SelectedDateRanges : DaysOfWeek : LogicalDayOffset : LogicalDayDuration : End Enum
+    Public Enum PropertyIds : Appointments : Owners : ActiveDay : LogicalDayOffset : LogicalDayDuration : End Enum
     Public Enum TimelineViewOwnerGroupingStyle : [Default] : Merged : Separate : End Enum
-    Public Enum TimeSlotDescriptorLabelStyle : [Default] : Normal : StartTime : End Enum
-    Public Enum TimeSlotInterval : FiveMinutes = 5 : SixMinutes = 6 : TenMinutes = 10 : FifteenMinutes = 15 : TwentyMinutes = 20 : ThirtyMinutes = 30 : SixtyMinutes = 60 : End Enum
+    Public Enum TimeSlotDescriptorLabelStyle : [Default] : StartTime : End Enum
+    Public Enum TimeSlotInterval : FiveMinutes = 5 : FifteenMinutes = 15 : ThirtyMinutes = 30 : End Enum
     Public Enum ViewStyle : Standard : Office2003 : VisualStudio2005 : Office2007 : End Enum
 
     ' ---- event args ----
@@ -247,7 +247,6 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Property StartDateTime As Date
         Public Property EndDateTime As Date
         Public Property Subject As String
-        Public Property Description As String
         Public Property Tag As Object
         Public Property Selected As Boolean
         Public Property Appearance As AppearanceBase = New Appearance()
@@ -284,11 +283,6 @@ Namespace Infragistics.Win.UltraWinSchedule
         Friend Sub RemoveWhere(p As Predicate(Of Appointment))
             If _list.RemoveAll(p) > 0 Then _info.Notify(PropertyIds.Appointments)
         End Sub
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
         Default Public ReadOnly Property Item(index As Integer) As Appointment
             Get
                 Return _list(index)
@@ -341,11 +335,6 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Function Add(start As Date, numberOfDays As Integer) As DateRange
             Return Add(start, start.AddDays(Math.Max(0, numberOfDays)))
         End Function
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
         Default Public ReadOnly Property Item(i As Integer) As DateRange
             Get
                 Return _list(i)
@@ -514,7 +503,6 @@ Namespace Infragistics.Win.UltraWinSchedule
     End Class
 
     Public Class TimeInterval
-        Public Property Interval As Integer = 1
     End Class
 
     Public Class TimeSlotRange

@@ -2,10 +2,10 @@
 Imports Infragistics.Win
 
 Namespace Infragistics.Win.UltraWinToolbars
-    Public Enum DockedPosition : Top : Bottom : Left : Right : Floating : End Enum
-    Public Enum StateButtonMenuDisplayStyle : [Default] : DisplayCheckmark : DisplayToolImage : End Enum
-    Public Enum ToolbarStyle : [Default] : Office2000 : OfficeXP : Office2003 : VisualStudio2005 : WindowsXP : Office2007 : End Enum
-    Public Enum ToolDisplayStyle : [Default] : ImageOnlyOnToolbars : TextOnlyAlways : TextOnlyInMenus : ImageAndText : End Enum
+    Public Enum DockedPosition : Top : Bottom : Left : Right : End Enum
+    Public Enum StateButtonMenuDisplayStyle : [Default] : DisplayCheckmark : End Enum
+    Public Enum ToolbarStyle : [Default] : Office2003 : VisualStudio2005 : WindowsXP : Office2007 : End Enum
+    Public Enum ToolDisplayStyle : [Default] : ImageOnlyOnToolbars : TextOnlyAlways : ImageAndText : End Enum
 
     Public Class ToolEventArgs
         Inherits EventArgs
@@ -27,7 +27,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public Property ToolTipText As String
         Public Property Width As Integer
         Public Property Enabled As Boolean = True
-        Public Property Visible As Boolean = True
     End Class
     Public Class InstanceProps
         Public Property IsFirstInGroup As Boolean
@@ -43,11 +42,6 @@ Namespace Infragistics.Win.UltraWinToolbars
         Protected Sub New(key As String)
             Me.Key = key
         End Sub
-        Public ReadOnly Property SharedProps As SharedProps
-            Get
-                Return SharedPropsInternal
-            End Get
-        End Property
         Friend Sub Changed()
             RaiseEvent UiChanged(Me, EventArgs.Empty)
         End Sub
@@ -131,9 +125,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Return Me.FirstOrDefault(Function(t) t.Key = key)
             End Get
         End Property
-        Public Function Exists(key As String) As Boolean
-            Return Item(key) IsNot Nothing
-        End Function
     End Class
 
     Public Class OptionSet
@@ -152,18 +143,12 @@ Namespace Infragistics.Win.UltraWinToolbars
         Public ReadOnly Property NonInheritedTools As New ToolsCollection()
         Public Property DockedColumn As Integer
         Public Property DockedRow As Integer
-        Public Property DockedPosition As DockedPosition
         Public Property IsMainMenuBar As Boolean
         Public Property Text As String
         Public Property Visible As Boolean = True
         Public Sub New(key As String)
             Me.Key = key
         End Sub
-        Public ReadOnly Property Tools As ToolsCollection
-            Get
-                Return NonInheritedTools
-            End Get
-        End Property
     End Class
     Public Class UltraToolbarsCollection
         Inherits System.Collections.ObjectModel.Collection(Of UltraToolbar)
@@ -203,7 +188,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             End Set
         End Property
         Private Sub ApplyStyle(s As ToolStrip)
-            s.RenderMode = If(_style = ToolbarStyle.WindowsXP OrElse _style = ToolbarStyle.Office2000, ToolStripRenderMode.System, ToolStripRenderMode.Professional)
+            s.RenderMode = If(_style = ToolbarStyle.WindowsXP, ToolStripRenderMode.System, ToolStripRenderMode.Professional)
         End Sub
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub

@@ -2,18 +2,18 @@
 Namespace Infragistics.Win
 
     Public Enum DefaultableBoolean : [Default] = 0 : [True] = 1 : [False] = 2 : End Enum
-    Public Enum Alpha : [Default] : Transparent : Opaque : UseAlphaLevel : End Enum
-    Public Enum ButtonDisplayStyle : [Default] : Always : OnMouseEnter : Never : End Enum
+    Public Enum Alpha : [Default] : Transparent : UseAlphaLevel : End Enum
+    Public Enum ButtonDisplayStyle : [Default] : Always : End Enum
     Public Enum DropDownStyle : [Default] : DropDown : DropDownList : End Enum
-    Public Enum EmbeddableElementDisplayStyle : [Default] : Standard : Office2000 : Office2003 : Office2007 : WindowsVista : End Enum
+    Public Enum EmbeddableElementDisplayStyle : [Default] : Office2003 : Office2007 : WindowsVista : End Enum
     Public Enum GradientStyle : [Default] : None : Vertical : Horizontal : ForwardDiagonal : BackwardDiagonal : VerticalWithTransparent : End Enum
-    Public Enum GradientAlignment : [Default] : Element : Client : Form : End Enum
+    Public Enum GradientAlignment : [Default] : Element : End Enum
     Public Enum HAlign : [Default] : Left : Center : Right : End Enum
     Public Enum VAlign : [Default] : Top : Middle : Bottom : End Enum
-    Public Enum TextTrimming : [Default] : None : Character : Word : EllipsisCharacter : EllipsisWord : EllipsisPath : End Enum
-    Public Enum HeaderStyle : [Default] : Standard : WindowsXPCommand : XPThemed : WindowsVista : End Enum
+    Public Enum TextTrimming : [Default] : EllipsisCharacter : End Enum
+    Public Enum HeaderStyle : [Default] : WindowsXPCommand : End Enum
     Public Enum Office2007ColorScheme : Blue : Black : Silver : End Enum
-    Public Enum ToolTipImage : [Default] : None : [Error] : Info : Warning : End Enum
+    Public Enum ToolTipImage : [Default] : End Enum
     Public Enum UIElementBorderStyle : [Default] : None : Solid : Dotted : Dashed : Raised : Inset : Rounded1 : Rounded4 : Rounded4Thick : RaisedSoft : InsetSoft : Etched : WindowsVista : End Enum
     Public Enum UIElementButtonStyle : [Default] : Flat : Borderless : Button3D : WindowsXPCommandButton : TaskPaneButton : WindowsVista : WindowsVistaButton : Office2007RibbonButton : End Enum
     Public Enum ValueListSortStyle : None : Ascending : Descending : End Enum
@@ -21,7 +21,7 @@ Namespace Infragistics.Win
     ''' <summary>Font settings of an appearance; a change is reported to the owning appearance.</summary>
     Public Class FontData
         Friend Owner As AppearanceBase
-        Private _name As String, _size As Single, _bold, _underline, _italic As DefaultableBoolean
+        Private _name As String, _size As Single, _bold, _underline As DefaultableBoolean
         Public Property Name As String
             Get
                 Return _name
@@ -46,14 +46,6 @@ Namespace Infragistics.Win
                 _bold = v : Touch()
             End Set
         End Property
-        Public Property Italic As DefaultableBoolean
-            Get
-                Return _italic
-            End Get
-            Set(v As DefaultableBoolean)
-                _italic = v : Touch()
-            End Set
-        End Property
         Public Property Underline As DefaultableBoolean
             Get
                 Return _underline
@@ -74,15 +66,14 @@ Namespace Infragistics.Win
             If Owner IsNot Nothing Then Owner.OnChanged()
         End Sub
         Friend Sub Reset()
-            _name = Nothing : _size = 0 : _bold = 0 : _underline = 0 : _italic = 0
+            _name = Nothing : _size = 0 : _bold = 0 : _underline = 0
         End Sub
         ''' <summary>The font these settings give over a base font, or the base font when none is set.</summary>
         Friend Function Apply(baseFont As Font) As Font
             If baseFont Is Nothing Then baseFont = Control.DefaultFont
-            If _name Is Nothing AndAlso _size <= 0 AndAlso _bold = 0 AndAlso _underline = 0 AndAlso _italic = 0 Then Return baseFont
+            If _name Is Nothing AndAlso _size <= 0 AndAlso _bold = 0 AndAlso _underline = 0 Then Return baseFont
             Dim st As FontStyle = baseFont.Style
             If _bold = DefaultableBoolean.True Then st = st Or FontStyle.Bold Else If _bold = DefaultableBoolean.False Then st = st And Not FontStyle.Bold
-            If _italic = DefaultableBoolean.True Then st = st Or FontStyle.Italic Else If _italic = DefaultableBoolean.False Then st = st And Not FontStyle.Italic
             If _underline = DefaultableBoolean.True Then st = st Or FontStyle.Underline Else If _underline = DefaultableBoolean.False Then st = st And Not FontStyle.Underline
             Try
                 Return New Font(If(_name, baseFont.FontFamily.Name), If(_size > 0, _size, baseFont.SizeInPoints), st, GraphicsUnit.Point)
@@ -415,7 +406,6 @@ Namespace Infragistics.Win
 
     Public NotInheritable Class Office2003Colors
         Public Shared ReadOnly Property ToolbarGradientLight As Color = Color.FromArgb(227, 239, 255)
-        Public Shared ReadOnly Property ToolbarGradientDark As Color = Color.FromArgb(123, 164, 224)
     End Class
 
     Public NotInheritable Class VisualStudio2005ColorTable

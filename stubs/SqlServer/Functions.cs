@@ -45,18 +45,12 @@ static class Values {
     if (v is long || v is double) return new DateTime(1900, 1, 1).AddDays(Double(v));
     var s = (v as string ?? throw Fail(v, "datetime")).Trim();
     if (DateTime.TryParseExact(s, Forms, Inv, DateTimeStyles.None, out var d)) return d;
-    if (style is 103 or 104 or 105 or 3 or 4 or 5 && DateTime.TryParse(s, CultureInfo.GetCultureInfo("en-GB"), DateTimeStyles.None, out d)) return d;
     if (DateTime.TryParse(s, Inv, DateTimeStyles.AllowWhiteSpaces, out d)) return d;
     throw new SqlError(241, "Conversion failed when converting date and/or time from character string.");
   }
   static string DateText(DateTime d, long style) => style switch {
     0 or 100 => d.ToString("MMM", Inv) + " " + d.Day.ToString().PadLeft(2) + " " + d.Year + " " + d.ToString("h:mmtt", Inv).PadLeft(7),
-    101 => d.ToString("MM/dd/yyyy", Inv), 102 => d.ToString("yyyy.MM.dd", Inv), 103 => d.ToString("dd/MM/yyyy", Inv),
-    104 => d.ToString("dd.MM.yyyy", Inv), 105 => d.ToString("dd-MM-yyyy", Inv), 106 => d.ToString("dd MMM yyyy", Inv),
-    107 => d.ToString("MMM dd, yyyy", Inv), 108 => d.ToString("HH:mm:ss", Inv), 110 => d.ToString("MM-dd-yyyy", Inv),
-    111 => d.ToString("yyyy/MM/dd", Inv), 112 => d.ToString("yyyyMMdd", Inv), 113 => d.ToString("dd MMM yyyy HH:mm:ss:fff", Inv),
-    114 => d.ToString("HH:mm:ss:fff", Inv), 120 => d.ToString("yyyy-MM-dd HH:mm:ss", Inv), 126 => d.ToString("yyyy-MM-ddTHH:mm:ss.fff", Inv),
-    23 => d.ToString("yyyy-MM-dd", Inv), _ => Canon(d) };
+    106 => d.ToString("dd MMM yyyy", Inv), _ => Canon(d) };
   public static string Text(object v, long style = 0) => v switch {
     string s when style != 0 && IsDate(s) || IsDate(v) => DateText(Date(v), style),
     string s => s, double d => d.ToString("R", Inv), byte[] b => Encoding.Latin1.GetString(b), _ => Convert.ToString(v, Inv) };
@@ -106,23 +100,9 @@ static class Values {
   }
 
   static readonly Dictionary<string, string> Parts = new() {
-    ["yy"] = "year", ["yyyy"] = "year", ["year"] = "year", ["qq"] = "quarter", ["q"] = "quarter", ["quarter"] = "quarter", ["mm"] = "month", ["m"] = "month", ["month"] = "month",
-    ["dy"] = "dayofyear", ["y"] = "dayofyear", ["dayofyear"] = "dayofyear", ["dd"] = "day", ["d"] = "day", ["day"] = "day", ["wk"] = "week", ["ww"] = "week", ["week"] = "week",
-    ["dw"] = "weekday", ["weekday"] = "weekday", ["hh"] = "hour", ["hour"] = "hour", ["mi"] = "minute", ["n"] = "minute", ["minute"] = "minute",
-    ["ss"] = "second", ["s"] = "second", ["second"] = "second", ["ms"] = "millisecond", ["millisecond"] = "millisecond" };
+    ["day"] = "day" };
   static string Part(object p) => Parts.TryGetValue(Convert.ToString(p).ToLowerInvariant(), out var r) ? r : throw new SqlError(155, $"'{p}' is not a recognized datepart option.");
-  static long DatePart(string p, DateTime d) => p switch {
-    "year" => d.Year, "quarter" => (d.Month + 2) / 3, "month" => d.Month, "dayofyear" => d.DayOfYear, "day" => d.Day, "week" => (d.DayOfYear + (int)new DateTime(d.Year, 1, 1).DayOfWeek + 6) / 7,
-    "weekday" => (int)d.DayOfWeek + 1, "hour" => d.Hour, "minute" => d.Minute, "second" => d.Second, _ => d.Millisecond };
-  static DateTime DateAdd(string p, long n, DateTime d) => p switch {
-    "year" => d.AddYears((int)n), "quarter" => d.AddMonths((int)n * 3), "month" => d.AddMonths((int)n), "week" => d.AddDays(7 * n), "hour" => d.AddHours(n),
-    "minute" => d.AddMinutes(n), "second" => d.AddSeconds(n), "millisecond" => d.AddMilliseconds(n), _ => d.AddDays(n) };
-  static long DateDiff(string p, DateTime a, DateTime b) => p switch {
-    "year" => b.Year - a.Year, "quarter" => (b.Year - a.Year) * 4 + (b.Month + 2) / 3 - (a.Month + 2) / 3, "month" => (b.Year - a.Year) * 12 + b.Month - a.Month,
-    "week" => (long)Math.Floor((b.Date.AddDays(-(int)b.DayOfWeek) - a.Date.AddDays(-(int)a.DayOfWeek)).TotalDays / 7),
-    "hour" => (long)(b.Date.AddHours(b.Hour) - a.Date.AddHours(a.Hour)).TotalHours, "minute" => (long)(Trunc(b, 60) - Trunc(a, 60)).TotalMinutes,
-    "second" => (long)(Trunc(b, 1) - Trunc(a, 1)).TotalSeconds, "millisecond" => (long)(b - a).TotalMilliseconds, _ => (long)(b.Date - a.Date).TotalDays };
-  static DateTime Trunc(DateTime d, int sec) => new(d.Ticks - d.Ticks % (TimeSpan.TicksPerSecond * sec));
+  static long DateDiff(string p, DateTime a, DateTime b) => (long)(b.Date - a.Date).TotalDays;
 
   // Functions under their T-SQL names, on each connection a session opens.
   public static void Register(SqliteConnection c, Session s) {
@@ -131,26 +111,13 @@ static class Values {
     void FN(string n, Func<object[], object> f, bool det = true) => c.CreateFunction<object>(n, args => s.Guard(() => f(args.Select(N).ToArray())), det);
     FN("__cast", a => a[0] == null ? null : Cast(a[0], (string)a[1], a.Length > 2 ? Long(a[2]) : 0));
     FN("__add", a => Add(a[0], a[1], 1)); FN("__sub", a => Add(a[0], a[1], -1));
-    FN("getdate", a => Canon(DateTime.Now), false); FN("sysdatetime", a => Canon(DateTime.Now), false); FN("getutcdate", a => Canon(DateTime.UtcNow), false);
+    FN("getdate", a => Canon(DateTime.Now), false);
     F1("len", a => (long)Text(a).TrimEnd(' ').Length);
-    F1("datalength", a => (long)(a is byte[] b ? b.Length : Text(a).Length));
     FN("charindex", a => a[0] == null || a[1] == null ? null : (long)Text(a[1]).IndexOf(Text(a[0]), Math.Max(0, (int)(a.Length > 2 ? Long(a[2]) - 1 : 0)), StringComparison.OrdinalIgnoreCase) + 1);
     F2("left", (a, n) => { var t = Text(a); return t[..Math.Clamp((int)Long(n), 0, t.Length)]; });
-    F2("right", (a, n) => { var t = Text(a); return t[^Math.Clamp((int)Long(n), 0, t.Length)..]; });
-    F1("space", n => new string(' ', (int)Long(n)));
-    F2("replicate", (a, n) => string.Concat(Enumerable.Repeat(Text(a), (int)Math.Max(0, Long(n)))));
-    F1("reverse", a => new string(Text(a).Reverse().ToArray()));
-    F1("ceiling", a => a is long ? a : Math.Ceiling(Double(a))); F1("floor", a => a is long ? a : Math.Floor(Double(a)));
-    F1("isnumeric", a => a is long || a is double || double.TryParse(Text(a), NumberStyles.Float, Inv, out _) ? 1L : 0L);
-    FN("concat", a => string.Concat(a.Select(x => x == null ? "" : Text(x))));
-    F1("year", a => (long)Date(a).Year); F1("month", a => (long)Date(a).Month); F1("day", a => (long)Date(a).Day);
-    FN("datepart", a => a[1] == null ? null : DatePart(Part(a[0]), Date(a[1])));
-    FN("datename", a => a[1] == null ? null : Part(a[0]) switch { "month" => Date(a[1]).ToString("MMMM", Inv), "weekday" => Date(a[1]).DayOfWeek.ToString(), var p => DatePart(p, Date(a[1])).ToString() });
-    FN("dateadd", a => a[1] == null || a[2] == null ? null : Canon(DateAdd(Part(a[0]), Long(a[1]), Date(a[2]))));
     FN("datediff", a => a[1] == null || a[2] == null ? null : DateDiff(Part(a[0]), Date(a[1]), Date(a[2])));
     FN("min_active_rowversion", a => Cast(s.Dbts() + 1, "timestamp"), false);
     FN("db_name", a => a.Length == 0 || a[0] == null ? s.Db : s.Server.Databases().FirstOrDefault(d => d.id == Long(a[0])).name, false);
-    FN("db_id", a => (long?)s.Server.Databases().FirstOrDefault(d => d.name.Equals(a.Length == 0 ? s.Db : Text(a[0]), StringComparison.OrdinalIgnoreCase)).id is long i && i > 0 ? i : null, false);
     FN("object_id", a => a[0] == null ? null : s.ObjectId(Text(a[0])), false);
     FN("databasepropertyex", a => s.Server.FindDb(Text(a[0])) is string d ? Text(a[1]).ToLowerInvariant() switch {
       "status" => s.Server.Mode(d).state, "useraccess" => s.Server.Mode(d).access, "updateability" => "READ_WRITE", "recovery" => "SIMPLE", "collation" => "SQL_Latin1_General_CP1_CI_AS", _ => null } : null, false);

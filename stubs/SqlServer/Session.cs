@@ -71,7 +71,7 @@ class Server {
     Regex.Split(script, @"^[ \t]*GO[ \t]*(?:--[^\n]*)?\r?$", RegexOptions.Multiline | RegexOptions.IgnoreCase).Where(b => b.Trim() != "");
 }
 
-class Ctx { public TdsWriter W; public Dictionary<string, Variable> Vars = new(); public int Kind = 0xFD; public long? Return; public bool Stop, Break, Continue; }
+class Ctx { public TdsWriter W; public Dictionary<string, Variable> Vars = new(); public int Kind = 0xFD; public long? Return; public bool Stop, Break; }
 class Variable { public string Type; public object Value; }
 class Arg { public string Name; public object Value, Result; public bool Output, Default; public SqlT Type; public string Target, Bound; }
 
@@ -79,7 +79,7 @@ partial class Session {
   public readonly Server Server; public string Db; public string LastError;
   SqliteConnection conn; readonly string loginDb; SqlError fnError;
   readonly HashSet<string> attached = new(); List<object[]> into;
-  int trancount; static long tranIds; long tranId; bool nocount, xactAbort; long identity, rowcount, lastErr;
+  int trancount; static long tranIds; long tranId; bool nocount; long identity, rowcount;
 
   public Session(Server s, string db) { Server = s; loginDb = db; Open(db); }
   void Open(string db) {
@@ -90,7 +90,7 @@ partial class Session {
   public void Close() { try { if (trancount > 0) Raw("ROLLBACK"); } catch (Exception) { } conn?.Dispose(); }
   public void Reset(TdsWriter w) {
     if (trancount > 0) { Raw("ROLLBACK"); trancount = 0; }
-    nocount = xactAbort = false; var old = Db; Open(loginDb);
+    nocount = false; var old = Db; Open(loginDb);
     if (old != Db) w.EnvChange(1, Db, old);
   }
   public object Guard(Func<object> f) { try { return f(); } catch (SqlError e) { fnError = e; throw; } }
@@ -135,13 +135,12 @@ partial class Session {
     try { a(); return true; }
     catch (Exception e) {
       var err = Map(e); c.W.Message(true, err.Number, err.Class, err.Message);
-      LastError = $"Msg {err.Number}: {err.Message}"; lastErr = err.Number; AfterError(c); return false;
+      LastError = $"Msg {err.Number}: {err.Message}"; AfterError(c); return false;
     }
   }
   void AfterError(Ctx c) {
     if (trancount == 0) return;
     if (raw.sqlite3_get_autocommit(conn.Handle) != 0) EndTran(c, 10);
-    else if (xactAbort) { Raw("ROLLBACK"); EndTran(c, 10); }
   }
   static readonly bool Trace = Environment.GetEnvironmentVariable("SQLSTANDIN_TRACE") == "1";
   static SqlError Unsupported(string what) => new(40517, $"Keyword or statement option '{what}' is not supported in this version of SQL Server.");
@@ -149,11 +148,11 @@ partial class Session {
   // ---- statements ----
   void Exec(Node n, Ctx c) {
     switch (n) {
-      case Block b: foreach (var x in b.Body) { Exec(x, c); if (c.Stop || c.Break || c.Continue) return; } break;
+      case Block b: foreach (var x in b.Body) { Exec(x, c); if (c.Stop || c.Break) return; } break;
       case IfNode f when f.Loop:
         for (int guard = 0; Cond(f.Cond, c); guard++) {
           if (guard > 1_000_000) throw Unsupported("WHILE of more than a million rounds");
-          Exec(f.Then, c); c.Continue = false; if (c.Break) { c.Break = false; break; } if (c.Stop) return;
+          Exec(f.Then, c); if (c.Break) { c.Break = false; break; } if (c.Stop) return;
         }
         break;
       case IfNode f: if (Cond(f.Cond, c)) Exec(f.Then, c); else if (f.Else != null) Exec(f.Else, c); break;
@@ -175,19 +174,13 @@ partial class Session {
         if (t.Count < 4 || !t[3].Is("set")) throw Unsupported("ALTER DATABASE " + (t.Count > 3 ? t[3].T : "")); AlterDbSet(Server.FindDb(Arg(2)), t); return; // user access and state; other options do nothing
       case "alter" when w1 == "table": AlterTable(t, c); return;
       case "drop" when w1 == "database": foreach (var item in Split(t, 2, t.Count)) DropDb(item[0].T); return;
-      case "drop" when w1 is "proc" or "procedure": DropProc(t); return;
       case "backup": Backup(t, c); return;
       case "restore": Restore(t, c); return;
       case "dbcc": Dbcc(t, c); return;
-      case "drop" when w1 is "table" or "view": {
+      case "drop" when w1 is "table": {
         int i = 2; bool ifx = t.Count > 3 && t[2].Is("if") && t[3].Is("exists"); if (ifx) i = 4;
         foreach (var item in Split(t, i, t.Count)) Run(new List<Tok> { t[0], t[1] }.Concat(ifx ? new[] { t[2], t[3] } : Array.Empty<Tok>()).Concat(item).ToList(), c, 0);
         return;
-      }
-      case "drop" when w1 == "index": {
-        int i = 2; bool ifx = t.Count > 3 && t[2].Is("if") && t[3].Is("exists"); if (ifx) i = 4;
-        var ix = i + 1 < t.Count && t[i + 1].Sym(".") ? t[i + 2] : t[i];
-        Raw($"DROP INDEX {(ifx ? "IF EXISTS " : "")}{Q(ix.T)}"); return;
       }
       case "truncate": Truncate(t, c); return;
       case "begin" when w1 is "tran" or "transaction": Begin(c); return;
@@ -195,10 +188,8 @@ partial class Session {
       case "rollback": Rollback(c); return;
       case "declare": Declare(t, c); return;
       case "set": Set(t, c); return;
-      case "print": c.W.Message(false, 0, 0, Values.Text(Eval(t.GetRange(1, t.Count - 1), c) ?? "")); return;
       case "return": c.Return = t.Count > 1 ? Values.Long(Eval(t.GetRange(1, t.Count - 1), c)) : 0; c.Stop = true; return;
       case "break": c.Break = true; return;
-      case "continue": c.Continue = true; return;
       case "exec" or "execute": ExecStmt(t, c); return;
       case "select": Select(t, c); return;
       case "with": Run(t, c, 0xC1); return;
@@ -206,7 +197,7 @@ partial class Session {
       case "insert": if (!t[1].Is("into")) t.Insert(1, new(K.Word, "INTO")); if (!OpenRowsetInsert(t, c) && !InsertExec(t, c)) Run(t, c, 0xC3); return;
       case "update": Run(t, c, 0xC5); return;
       case "delete": if (!t[1].Is("from")) t.Insert(1, new(K.Word, "FROM")); Run(t, c, 0xC4); return;
-      case "create" or "drop" when w1 is "index" or "unique" or "view" or "nonclustered" or "clustered": Run(t, c, 0); return;
+      case "create" when w1 is "view": Run(t, c, 0); return;
       default: throw TSql.Starts.Contains(w0) ? Unsupported(t[0].T.ToUpperInvariant() + (w1 != "" ? " " + t[1].T.ToUpperInvariant() : "")) : new SqlError(102, $"Incorrect syntax near '{t[0].T}'.", 15);
     }
   }
@@ -286,13 +277,9 @@ partial class Session {
     if (vs.All(v => v is byte[])) return SqlT.Bin(longest);
     return SqlT.NVar(longest);
   }
-  static string TypeName(SqlT t) => t.Code switch {
-    0x26 => t.Len switch { 1 => "tinyint", 2 => "smallint", 4 => "int", _ => "bigint" }, 0x68 => "bit", 0x6D => t.Len == 4 ? "real" : "float",
-    0x6A => $"decimal({t.Prec},{t.Scale})", 0x6E => t.Len == 4 ? "smallmoney" : "money", 0x6F => "datetime",
-    0xE7 => $"nvarchar({(t.Len < 0 ? -1 : t.Len / 2)}) COLLATE NOCASE", _ => $"varbinary({t.Len})" };
 
   object Var(string name, Ctx c) => name switch {
-    "@__identity" => identity == 0 ? null : identity, "@__rowcount" => rowcount, "@__trancount" => (long)trancount, "@__error" => lastErr,
+    "@__identity" => identity == 0 ? null : identity, "@__rowcount" => rowcount, "@__trancount" => (long)trancount,
     "@__version" => Server.VersionText,
     _ => c.Vars.TryGetValue(name, out var v) ? v.Value : throw new SqlError(137, $"Must declare the scalar variable \"{name}\".") };
   object Eval(List<Tok> expr, Ctx c) {

@@ -1,4 +1,4 @@
-// Stand-in for SQL Server: the statements that take more than a rewrite (tables, variables, procedures, SELECT INTO) and the catalog views.
+// Stand-in for SQL Server: the statements that take more than a rewrite (tables, variables, procedures) and the catalog views.
 using System.Text;
 using System.Text.RegularExpressions;
 using Microsoft.Data.Sqlite;
@@ -111,10 +111,6 @@ partial class Session {
       foreach (var it in Split(t, k + 1, t.Count)) Run(pre.Concat(new[] { W("ADD"), W("COLUMN") }).Concat(Column(it, null, new())).ToList(), c, 0);
       return;
     }
-    if (t[k].Is("drop") && k + 1 < t.Count && t[k + 1].Is("column")) {
-      foreach (var it in Split(t, k + 2, t.Count)) Run(pre.Concat(new[] { W("DROP"), W("COLUMN") }).Concat(it).ToList(), c, 0);
-      return;
-    }
     throw Unsupported("ALTER TABLE " + string.Join(" ", t.Skip(k).Take(2).Select(x => x.T.ToUpperInvariant())));
   }
 
@@ -159,7 +155,6 @@ partial class Session {
     bool on = t.Count > 2 && t[^1].Is("on");
     switch (t.Count > 1 ? t[1].T.ToLowerInvariant() : "") {
       case "nocount": nocount = on; return;
-      case "xact_abort": xactAbort = on; return;
       case "rowcount" when t.Count > 2 && t[2].T == "0": return;
       case "fmtonly": fmtOnly = on; return;
       case "implicit_transactions" or "parseonly" or "noexec" when !on: return;
@@ -175,11 +170,6 @@ partial class Session {
     int i = 1; if (i < t.Count && t[i].Is("distinct", "all")) i++;
     if (i < t.Count && t[i].Is("top")) i = t[i + 1].Sym("(") ? TSql.Match(t, i + 1) + 1 : i + 2;
     if (i + 1 < t.Count && t[i].K == K.Var && t[i + 1].Sym("=")) { AssignSelect(t, i, c); return; }
-    for (int k = 1; k < t.Count; k++) {
-      if (t[k].Sym("(")) { k = TSql.Match(t, k); continue; }
-      if (t[k].Is("from", "union")) break;
-      if (t[k].Is("into")) { SelectInto(t, k, c); return; }
-    }
     Run(t, c, 0xC1);
   }
   void AssignSelect(List<Tok> t, int i, Ctx c) {
@@ -198,24 +188,6 @@ partial class Session {
       }
     rowcount = r.rows.Count;
   }
-  void SelectInto(List<Tok> t, int into, Ctx c) {
-    int e = into + 2; while (e < t.Count && t[e].Sym(".")) { e++; if (e < t.Count && t[e].Name) e++; }
-    var target = t.GetRange(into + 1, e - into - 1);
-    var rw = new Rewriter(this); var r = Query(rw.Sql(t.Take(into).Concat(t.Skip(e)).ToList()), rw, c);
-    var cols = r.names.Select((n, i) => {
-      if (n == "") throw new SqlError(1038, "An object or column name is missing or empty. For SELECT INTO statements, verify each column has a name.");
-      var d = r.decls[i]; var tb = d == null ? "" : Values.Type(d).name;
-      return Q(n) + " " + (d == null || tb == "integer" ? TypeName(TypeFor(d, r.rows.Select(x => x[i]))) : d + (IsText(tb) ? " COLLATE NOCASE" : ""));
-    }).ToList();
-    bool temp = target[^1].T.StartsWith('#'); var tn = new Rewriter(this).Sql(target);
-    Raw($"CREATE {(temp ? "TEMP " : "")}TABLE {tn} ({string.Join(", ", cols)})");
-    using var cmd = conn.CreateCommand(); cmd.CommandText = $"INSERT INTO {tn} VALUES ({string.Join(",", cols.Select((_, i) => "@p" + i))})";
-    foreach (var row in r.rows) {
-      cmd.Parameters.Clear(); for (int i = 0; i < row.Length; i++) cmd.Parameters.AddWithValue("@p" + i, row[i] ?? DBNull.Value);
-      try { cmd.ExecuteNonQuery(); } catch (SqliteException x) { throw Map(x); }
-    }
-    Done(c, 0xC3, r.rows.Count);
-  }
 
   // ---- procedures ----
   // INSERT INTO t [(columns)] EXEC ...: the rows that the procedure or batch returns go into t.
@@ -232,11 +204,9 @@ partial class Session {
       var sql = Values.Text(Eval(t.GetRange(2, TSql.Match(t, 1) - 2), c));
       Exec(TSql.Parse(TSql.Tokens(sql)), new Ctx { W = c.W, Kind = c.Kind }); return;
     }
-    int i = 1; string retVar = null;
-    if (i + 1 < t.Count && t[i].K == K.Var && t[i + 1].Sym("=")) { retVar = t[i].T; i += 2; }
+    int i = 1;
     string name;
-    if (t[i].K == K.Var) name = Values.Text(Var(t[i++].T, c));
-    else { var sb = new StringBuilder(t[i++].T); while (i < t.Count && t[i].Sym(".")) { sb.Append('.'); i++; if (i < t.Count && t[i].Name) sb.Append(t[i++].T); } name = sb.ToString(); }
+    { var sb = new StringBuilder(t[i++].T); while (i < t.Count && t[i].Sym(".")) { sb.Append('.'); i++; if (i < t.Count && t[i].Name) sb.Append(t[i++].T); } name = sb.ToString(); }
     var args = new List<Arg>();
     foreach (var it in Split(t, i, t.Count)) {
       var a = new Arg(); int k = 0, end = it.Count;
@@ -249,9 +219,8 @@ partial class Session {
       if (a.Output) a.Target = val.Count == 1 && val[0].K == K.Var ? val[0].T : throw new SqlError(179, "Cannot use the OUTPUT option when passing a constant to a stored procedure.");
       args.Add(a);
     }
-    long ret = Call(name, args, c);
+    Call(name, args, c);
     foreach (var a in args.Where(x => x.Output)) if (c.Vars.TryGetValue(a.Target, out var v)) v.Value = Values.Cast(a.Result, v.Type);
-    if (retVar != null) (c.Vars.TryGetValue(retVar, out var rv) ? rv : throw new SqlError(137, $"Must declare the scalar variable \"{retVar}\".")).Value = ret;
   }
 
   long Call(string name, List<Arg> args, Ctx c) {
@@ -302,14 +271,6 @@ partial class Session {
     if (!exists && alter) throw new SqlError(208, $"Invalid object name '{name}'.");
     Rows("INSERT OR REPLACE INTO __procs VALUES (@p0, @p1, @p2, @p3)", name, TSql.Text(ps), TSql.Text(t.Skip(asAt + 1)), Values.Canon(DateTime.Now));
   }
-  void DropProc(List<Tok> t) {
-    int i = 2; bool ifx = t.Count > 3 && t[2].Is("if") && t[3].Is("exists"); if (ifx) i = 4;
-    foreach (var it in Split(t, i, t.Count)) {
-      var name = it[^1].T;
-      bool gone = Rows("SELECT 1 FROM sqlite_master WHERE name = '__procs'").Count > 0 && Rows("DELETE FROM __procs WHERE name = @p0 RETURNING 1", name).Count > 0;
-      if (!gone && !ifx) throw new SqlError(3701, $"Cannot drop the procedure '{name}', because it does not exist or you do not have permission.");
-    }
-  }
 
   // ---- catalog ----
   // @@DBTS, the last rowversion the database gave (MIN_ACTIVE_ROWVERSION() is the next).
@@ -332,7 +293,7 @@ partial class Session {
 
   const string ObjCols = "name nvarchar(128), object_id int, principal_id int, schema_id int, parent_object_id int, type char(2), type_desc nvarchar(60), create_date datetime, modify_date datetime, is_ms_shipped bit";
   static readonly Dictionary<string, string> CatalogCols = new() {
-    ["sys.objects"] = ObjCols, ["sys.tables"] = ObjCols, ["sys.views"] = ObjCols, ["sys.procedures"] = ObjCols,
+    ["sys.objects"] = ObjCols, ["sys.tables"] = ObjCols, ["sys.procedures"] = ObjCols,
     ["sysobjects"] = "name nvarchar(128), id int, xtype char(2), uid smallint, type char(2), crdate datetime, parent_obj int",
     ["sys.columns"] = "object_id int, name nvarchar(128), column_id int, system_type_id tinyint, user_type_id int, max_length smallint, precision tinyint, scale tinyint, is_nullable bit, is_identity bit",
     ["sys.types"] = "name nvarchar(128), system_type_id tinyint, user_type_id int, schema_id int, max_length smallint, precision tinyint, scale tinyint, is_nullable bit, is_user_defined bit",
@@ -374,9 +335,9 @@ partial class Session {
     var objs = Rows($"SELECT rowid, name, CASE type WHEN 'table' THEN 'U' ELSE 'V' END, sql FROM {Q(alias)}.sqlite_master WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite%' AND substr(name, 1, 2) <> '__'");
     if (Rows($"SELECT 1 FROM {Q(alias)}.sqlite_master WHERE name = '__procs'").Count > 0) objs.AddRange(Rows($"SELECT rowid + 1000000, name, 'P', '' FROM {Q(alias)}.__procs"));
     string Desc(object k) => (string)k switch { "U" => "USER_TABLE", "V" => "VIEW", _ => "SQL_STORED_PROCEDURE" };
-    var want = view switch { "sys.tables" => "U", "sys.views" => "V", "sys.procedures" => "P", _ => null };
+    var want = view switch { "sys.tables" => "U", "sys.procedures" => "P", _ => null };
     switch (view) {
-      case "sys.objects" or "sys.tables" or "sys.views" or "sys.procedures":
+      case "sys.objects" or "sys.tables" or "sys.procedures":
         return objs.Where(o => want == null || (string)o[2] == want).Select(o => new object[] { o[1], o[0], null, 1, 0, o[2], Desc(o[2]), me.created, me.created, 0 });
       case "sysobjects": return objs.Select(o => new object[] { o[1], o[0], o[2], 1, o[2], me.created, 0 });
     }

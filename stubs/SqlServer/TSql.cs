@@ -143,12 +143,12 @@ class Rewriter {
     "between", "then", "when", "else", "end", "case", "set", "values", "order", "group", "by", "having", "union", "all", "distinct", "top",
     "into", "insert", "update", "delete", "exists", "escape", "desc", "asc", "limit", "with", "over", "partition", "collate", "default",
     "primary", "key", "references", "check", "unique", "constraint", "table", "create", "drop", "alter", "add", "if", "return", "except", "intersect" };
-  static readonly HashSet<string> DateFns = new(StringComparer.OrdinalIgnoreCase) { "dateadd", "datediff", "datepart", "datename" };
+  static readonly HashSet<string> DateFns = new(StringComparer.OrdinalIgnoreCase) { "datediff" };
   static readonly HashSet<string> Catalog = new(StringComparer.OrdinalIgnoreCase) {
-    "objects", "tables", "views", "procedures", "columns", "types", "databases", "sysobjects", "sysdatabases", "database_files", "master_files" };
+    "objects", "tables", "procedures", "columns", "types", "databases", "sysobjects", "sysdatabases", "database_files", "master_files" };
   // T-SQL functions whose SQLite name differs; the rest are SQLite's own or registered by Functions under their T-SQL name.
   public static readonly Dictionary<string, string> Renamed = new(StringComparer.OrdinalIgnoreCase) {
-    ["isnull"] = "ifnull", ["scope_identity"] = "@@identity" };
+    ["isnull"] = "ifnull" };
 
   public string Sql(List<Tok> t) => string.Join(" ", Level(t, 0, t.Count).Select(x => x.Sql));
   public List<Tok> Level(List<Tok> t, int a, int b) {
@@ -162,28 +162,23 @@ class Rewriter {
         if (fn == "openrowset" && t[i + 1].Is("bulk")) { // OPENROWSET(BULK 'file', SINGLE_BLOB): the file's bytes as BulkColumn
           o[^1] = new(K.Sym, "("); o.AddRange(new Tok[] { new(K.Word, "SELECT"), new(K.Word, "__readfile"), new(K.Sym, "("), t[i + 2], new(K.Sym, ")"), new(K.Word, "AS"), new(K.Word, "BulkColumn"), new(K.Sym, ")") }); i = j; continue;
         }
-        if (fn == "convert" || fn == "try_convert" || fn == "cast" || fn == "try_cast") { o.RemoveAt(o.Count - 1); o.AddRange(Cast(t, i, j, fn.EndsWith("cast"))); i = j; continue; }
+        if (fn == "convert" || fn == "cast") { o.RemoveAt(o.Count - 1); o.AddRange(Cast(t, i, j, fn.EndsWith("cast"))); i = j; continue; }
         o.Add(x);
         if (DateFns.Contains(fn) && t[i + 1].K == K.Word) { o.Add(new(K.Str, t[i + 1].T.ToLowerInvariant())); o.AddRange(Level(t, i + 2, j)); }
         else o.AddRange(Level(t, i + 1, j));
         o.Add(t[j]); i = j; continue;
       }
       if (x.Is("top") && i + 1 < b) {
-        if (t[i + 1].Sym("(")) { int j = TSql.Match(t, i + 1); limit = Level(t, i + 2, j); i = j; } else limit = new() { t[++i] };
-        if (i + 1 < b && t[i + 1].Is("percent")) throw new SqlError(102, "Incorrect syntax near 'PERCENT': TOP ... PERCENT is not run by the stand-in.");
-        if (i + 2 < b && t[i + 1].Is("with") && t[i + 2].Is("ties")) i += 2;
+        limit = new() { t[++i] };
         continue;
       }
-      if (x.Is("option") && i + 1 < b && t[i + 1].Sym("(")) { i = TSql.Match(t, i + 1); continue; }
       if (x.Is("clustered", "nonclustered")) continue;
       if (x.Is("on") && i + 1 < b && t[i + 1].Name && t[i + 1].T.Equals("primary", StringComparison.OrdinalIgnoreCase) && (i + 2 >= b || !t[i + 2].Sym("("))) { i++; continue; }
-      if (x.Is("textimage_on")) { i++; continue; }
       if (x.Is("max") && i > 0 && t[i - 1].Sym("(") && i + 1 < t.Count && t[i + 1].Sym(")")) { o.Add(new(K.Num, "-1")); continue; }
-      if (x.Is("current_timestamp")) { o.Add(new(K.Word, "getdate")); o.Add(new(K.Sym, "(")); o.Add(new(K.Sym, ")")); continue; }
       if (x.K == K.Var) { o.Add(Variable(x)); continue; }
       if (x.Name && (i + 1 < b && t[i + 1].Sym(".") || x.K == K.Word && Catalog.Contains(x.T) && x.T.StartsWith("sys", StringComparison.OrdinalIgnoreCase))) { i = NameAt(t, i, b, o); continue; }
       if (x.K == K.Word && Renamed.TryGetValue(x.T, out var r) && i + 1 < b && t[i + 1].Sym("(")) {
-        if (r.StartsWith("@")) { o.Add(Variable(new(K.Var, r))); i = TSql.Match(t, i + 1); } else o.Add(new(K.Word, r));
+        o.Add(new(K.Word, r));
         continue;
       }
       // A date written as text beside a comparison is compared as that date, as T-SQL converts it to the datetime it meets.
@@ -197,7 +192,7 @@ class Rewriter {
 
   static bool Cmp(Tok x) => x.K == K.Sym && x.T is "=" or "<>" or "!=" or "<" or ">" or "<=" or ">=" || x.Is("between");
   Tok Variable(Tok x) {
-    var name = x.T switch { "@@identity" or "@@rowcount" or "@@trancount" or "@@error" or "@@version" => "@__" + x.T[2..], _ => x.T };
+    var name = x.T switch { "@@identity" or "@@rowcount" or "@@trancount" or "@@version" => "@__" + x.T[2..], _ => x.T };
     Vars.Add(name); return new(K.Var, name);
   }
 
