@@ -114,16 +114,16 @@ Public Class QueryDesignerDialog
         Dim b As QueryBuilder = Current
         If b Is Nothing Then Return
         Dim f As QueryField = CurrentField
-        ' The tables of the output fields, each once.
-        Dim used As New List(Of DataTable)
-        For Each q As QueryField In b.QueryFields
-            If q.Output AndAlso Not String.IsNullOrEmpty(q.Table) Then
-                Dim tbl As DataTable = _myschema.Tables(q.Table)
-                If tbl IsNot Nothing AndAlso Not used.Contains(tbl) Then used.Add(tbl)
-            End If
-        Next
         Select Case CType(sender, Button).Text
             Case "Join..."
+                ' The tables of the output fields, each once.
+                Dim used As New List(Of DataTable)
+                For Each q As QueryField In b.QueryFields
+                    If q.Output AndAlso Not String.IsNullOrEmpty(q.Table) Then
+                        Dim tbl As DataTable = _myschema.Tables(q.Table)
+                        If tbl IsNot Nothing AndAlso Not used.Contains(tbl) Then used.Add(tbl)
+                    End If
+                Next
                 ' With a current field's table, that table is the child side and the join type shows.
                 Dim t As DataTable = Nothing
                 If f IsNot Nothing AndAlso Not String.IsNullOrEmpty(f.Table) Then t = _myschema.Tables(f.Table)

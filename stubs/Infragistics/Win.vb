@@ -334,12 +334,10 @@ Namespace Infragistics.Win
         Public Sub AddRange(items As ValueListItem())
             For Each it In items : MyBase.Add(it) : Next
         End Sub
-        Friend Sub Sort(style As ValueListSortStyle)
-            If style = ValueListSortStyle.None Then Return
-            Dim l = Items.OrderBy(Function(i) i.DisplayText, StringComparer.CurrentCultureIgnoreCase).ToList()
-            If style = ValueListSortStyle.Descending Then l.Reverse()
-            Items.Clear() : For Each i In l : Items.Add(i) : Next
-            RaiseEvent Changed(Me, EventArgs.Empty)
+        ''' <summary>Puts the items again, each through InsertItem, which places it by the list's SortStyle.</summary>
+        Friend Sub Sort()
+            Dim l = Items.ToList()
+            Items.Clear() : For Each i In l : InsertItem(Count, i) : Next
         End Sub
         Protected Overrides Sub InsertItem(index As Integer, item As ValueListItem)
             If _list IsNot Nothing AndAlso _list.SortStyle <> ValueListSortStyle.None Then ' a sorted list puts the item in its place
@@ -375,7 +373,7 @@ Namespace Infragistics.Win
                 Return _sort
             End Get
             Set(v As ValueListSortStyle)
-                _sort = v : ValueListItems.Sort(v)
+                _sort = v : ValueListItems.Sort()
             End Set
         End Property
         Public Function GetPairs() As List(Of KeyValuePair(Of Object, String)) Implements IValueList.GetPairs
