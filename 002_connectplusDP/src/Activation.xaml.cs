@@ -396,28 +396,27 @@ namespace connectplusDP {
         /// <summary>
         /// The "stop" argument breaks the loop between this method and DoRepairIndex. DoRepairIndex
         /// calls back with "stop" after a successful repair, and that call returns true without
-        /// repairing again. A first call returns true whenever DoRepairIndex does not throw,
-        /// whatever result it returns. If the first repair attempt throws, it is tried once more
+        /// repairing again. A first call returns the result that DoRepairIndex returns.
+        /// If the first repair attempt throws, it is tried once more
         /// from the catch block.
         /// </summary>
         private bool DBIndexCheck(string errorCase) {
             try {
                 log.Info("SP ENABLE ADDON started.");
                 if(errorCase != "stop") {
-                    DoRepairIndex();
+                    return DoRepairIndex();
                 }
                 return true;
             }
             catch(Exception) {
                 if(errorCase != "stop") {
-                    DoRepairIndex();
+                    return DoRepairIndex();
                 }
                 else {
                     log.Info("Index check failed..");
                     post.postError("Index check failed", "CRASH", "HIGH", "PENDING DEVELOPER");
                     return false;
                 }
-                return true;
             }
         }
 
@@ -866,10 +865,10 @@ namespace connectplusDP {
                 Mouse.OverrideCursor = System.Windows.Input.Cursors.Wait;
                 int i = 0;
                 // i follows showdetailsList order, which is the same as checkUpList order because
-                // only copies are ever sorted. Only rows marked Error "True" are run again. Passes
+                // only copies are ever sorted. Only rows not marked Error "False" are run again. Passes
                 // already in stsChk stay counted, so the total can reach checkUpList.Count.
                 foreach(ShowDetails checkitem in showdetailsList) {
-                    if(checkitem.Error == "True") {
+                    if(checkitem.Error != "False") {
                         if(checkitem.name == "DB CheckUp") {
                             DbCheckUp(i, "");
                         }
@@ -1021,6 +1020,10 @@ namespace connectplusDP {
                 log.Info("Exiting After Activation.");
             }
             catch(Exception ex) {
+                this.btnActivate.IsEnabled = true;
+                this.btnActivate.Content = "Start Data Sync";
+                txtSyncWait.Visibility = Visibility.Hidden;
+                Mouse.OverrideCursor = System.Windows.Input.Cursors.Arrow;
                 post.postError(ex.Message, "CRASH", "HIGH", "PENDING DEVELOPER");
             }
         }
