@@ -187,8 +187,8 @@ namespace connectplusDP
                     urlstr = urlstr + "</trans_id>";
                     urlstr = urlstr + "<product_id>" + prodId;
                     urlstr = urlstr + "</product_id>";
-                    // Values are concatenated without XML escaping, so a description containing <
-                    // or & yields malformed XML.
+                    // Values other than the description are concatenated without XML escaping, so
+                    // one containing < or & yields malformed XML.
                     urlstr = urlstr + "<complaint_code>" + r["COMPLAINT_CODE"].ToString();
                     urlstr = urlstr + "</complaint_code>";
 
@@ -209,7 +209,7 @@ namespace connectplusDP
                     urlstr = urlstr + "</severity>";
                     urlstr = urlstr + "<priority>" + priorityId;
                     urlstr = urlstr + "</priority>";
-                    urlstr = urlstr + "<description>" + r["description"].ToString();
+                    urlstr = urlstr + "<description>" + System.Security.SecurityElement.Escape(r["description"].ToString());
                     urlstr = urlstr + "</description>";
                     urlstr = urlstr + "<issue_datetime>" + r["issuedatetime"].ToString();
                     urlstr = urlstr + "</issue_datetime>";
