@@ -330,10 +330,14 @@ namespace connectplusDP
             Mouse.OverrideCursor = System.Windows.Input.Cursors.Wait;
 
             log.Info("Restarting Service by user...");
-            // StopService does not wait, so the status read next may still show Stopping.
-            // StartService can then throw because the service is not yet stopped, and the
-            // exception is only logged.
+            // StopService does not wait, so a pending stop is waited out here before
+            // StartService is called.
             StopService("WebSync");
+            using (ServiceController stopping = new ServiceController("WebSync"))
+            {
+                if (stopping.Status == ServiceControllerStatus.StopPending)
+                    stopping.WaitForStatus(ServiceControllerStatus.Stopped);
+            }
 
             
             txtServiceStatus.Text = "Status: " + IsServiceRunning("WebSync");
