@@ -89,6 +89,7 @@ namespace connectplusDP
                 }
                 this.AllowsTransparency = true;
                 backgroundWorker1 = new BackgroundWorker();
+                backgroundWorker1.WorkerSupportsCancellation = true;
                 backgroundWorker1.DoWork += new DoWorkEventHandler(backgroundWorker1_DoWork);
                 // Starts the loop that refreshes the last error every 10 seconds on the UI thread.
                 backgroundWorker1.RunWorkerAsync(2000);
@@ -129,9 +130,8 @@ namespace connectplusDP
         {
             try
             {
-                // There is no exit condition. The loop keeps running even while the popup is
-                // hidden.
-                while (true)
+                // The loop runs until cancellation is requested when the popup is minimised.
+                while (!backgroundWorker1.CancellationPending)
                 {
                     System.Windows.Application.Current.Dispatcher.Invoke(() =>
                     {
@@ -257,6 +257,8 @@ namespace connectplusDP
         {
             // Clearing the static reference makes the next tray click build a new popup.
             MainWindow.PopUpWindow = null;
+            if (backgroundWorker1 != null)
+                backgroundWorker1.CancelAsync();
             this.Hide();
         }
         //restarting the service
@@ -264,8 +266,8 @@ namespace connectplusDP
         {
             log.Info("Starting service..");
             ServiceController sc = new ServiceController("WebSync");
-            // The same one-second budget covers the whole stop and start. For example, if stopping
-            // takes 300 ms, starting gets 700 ms.
+            // Stopping is waited out in full; starting gets what remains of one second. For
+            // example, if stopping takes 300 ms, starting gets 700 ms.
             TimeSpan timeout = TimeSpan.FromMilliseconds(1000);
             try
             {
@@ -275,7 +277,7 @@ namespace connectplusDP
                         {
                             int millisec1 = Environment.TickCount;
                             sc.Stop();
-                            sc.WaitForStatus(ServiceControllerStatus.Stopped, timeout);
+                            sc.WaitForStatus(ServiceControllerStatus.Stopped);
                             int millisec2 = Environment.TickCount;
 
                             // If stopping takes longer than one second, this value is negative and
