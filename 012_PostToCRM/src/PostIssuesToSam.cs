@@ -177,7 +177,7 @@ namespace PostToCRM
                 severityId = (int)issue.severity;
                 priorityId = (int)issue.priority;
                 
-                // Values are concatenated into the XML exactly as given, with no escaping.
+                // Values other than the description are concatenated into the XML exactly as given, with no escaping.
                 urlstr = baseURL1 + "<trans_id>" + sId + "</trans_id>";
                 urlstr += "<product_id>" + prodId + "</product_id>";
                 urlstr += "<complaint_code>" + issue.complaint_code.ToString() + "</complaint_code>";
@@ -190,17 +190,17 @@ namespace PostToCRM
                 urlstr += "<priority>" + priorityId + "</priority>";
                
                 urlstr += "<base_product_id>" + baseprodId + "</base_product_id>";
-                urlstr += "<description>" + issue.description.ToString() + "</description>";
+                urlstr += "<description>" + System.Security.SecurityElement.Escape(issue.description.ToString()) + "</description>";
                 // DateTime.ToString uses the current culture, so the date format sent depends on
                 // the machine's regional settings.
                 urlstr += "<issue_datetime>" + issue.issuedatetime.ToString() + "</issue_datetime>";
                 urlstr += "</POST_POS_ISSUE>";
 
                 // Submit request
-                HttpWebResponse result = MakeRequest(baseURL, urlstr);
-
+                using (HttpWebResponse result = MakeRequest(baseURL, urlstr))
                 // Classic streamReader code
-                StreamReader sr = new StreamReader(result.GetResponseStream(), System.Text.Encoding.UTF8);
+                using (StreamReader sr = new StreamReader(result.GetResponseStream(), System.Text.Encoding.UTF8))
+                {
 
                 // Read all text
                 String final_result = sr.ReadToEnd().ToString();
@@ -226,6 +226,7 @@ namespace PostToCRM
                 else
                 {
                     log.Info("Issue posted failed. Error Message " + result.StatusCode.ToString() + " " + result.StatusDescription );
+                }
                 }
 
 

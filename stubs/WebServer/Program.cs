@@ -204,7 +204,7 @@ static class Program {
     return Keep(meta, ext, complaint, files);
   }
 
-  // arg1=<POST_POS_ISSUE>..</POST_POS_ISSUE>; values arrive unescaped, so fields are cut out by their tags, not parsed as XML.
+  // arg1=<POST_POS_ISSUE>..</POST_POS_ISSUE>; fields are cut out by their tags.
   static Resp Issue(Req r) {
     var t = r.Text;
     if (t.StartsWith("arg1=")) { t = t[5..]; if (!t.TrimStart().StartsWith('<')) t = WebUtility.UrlDecode(t); }
