@@ -2785,7 +2785,7 @@ repeat:
                 postString.AppendFormat("<complaint_id>{0}</complaint_id>", existingOpenComplaintId)
             End If
             postString.AppendFormat("<issue_datetime>{0}</issue_datetime>", Now.ToString("yyyy-MM-dd HH:mm:ss"))
-            postString.AppendFormat("<description>System Name: {0}      Description:{1}</description>", If(dbListener IsNot Nothing, dbListener.SystemName, My.Computer.Name), desc)
+            postString.AppendFormat("<description>System Name: {0}      Description:{1}</description>", If(dbListener IsNot Nothing, dbListener.SystemName, My.Computer.Name), System.Security.SecurityElement.Escape(desc))
             postString.AppendFormat("<complaint_code>{0}</complaint_code>", complaint_type)
             postString.AppendFormat("<support_status>{0}</support_status>", status)
             If Not String.IsNullOrEmpty(extraXMLInfo) Then

@@ -175,6 +175,8 @@ Public Class JobTests
         ' The check switched the running FrmMain's timers back on, not those of a form made on the worker thread.
         Assert.True(Main.TmrDBCheck.Enabled)
         Assert.Contains("Database auto fix done", SamPosts())
+        ' A description with < or & still makes well-formed meta data, which the server takes.
+        Assert.NotEqual("", postToSAM("Page (1:9) <RPOS7> & RPOS7ACC", "157", "T4", False))
     End Sub
 
     <Fact>
