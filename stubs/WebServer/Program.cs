@@ -207,7 +207,7 @@ static class Program {
   // arg1=<POST_POS_ISSUE>..</POST_POS_ISSUE>; fields are cut out by their tags.
   static Resp Issue(Req r) {
     var t = r.Text;
-    if (t.StartsWith("arg1=")) { t = t[5..]; if (!t.TrimStart().StartsWith('<')) t = WebUtility.UrlDecode(t); }
+    if (t.StartsWith("arg1=")) t = t[5..];
     int a = t.IndexOf("<POST_POS_ISSUE>"), b = t.LastIndexOf("</POST_POS_ISSUE>");
     if (a < 0 || b < a) return PosRes(false, "arg1 holds no <POST_POS_ISSUE> element");
     var issue = t[a..(b + "</POST_POS_ISSUE>".Length)];
