@@ -16,7 +16,7 @@ Public NotInheritable Class FormUpload
         uploadWatch.Start()
 
         Try
-            URI = URI & "?file_name=" & fileName & "&md5=" & MD5hashValue
+            URI = URI & "?file_name=" & System.Uri.EscapeDataString(fileName) & "&md5=" & System.Uri.EscapeDataString(MD5hashValue)
             Dim stringContent As HttpContent = New StreamContent(File.OpenRead(filePath))
             System.Net.ServicePointManager.Expect100Continue = False
 
@@ -77,7 +77,6 @@ Public NotInheritable Class FormUpload
         Dim objResponse As System.Net.HttpWebResponse
         Dim reader As System.IO.StreamReader
         Dim responseData As String = String.Empty
-        Dim asciiEnc As ASCIIEncoding = New ASCIIEncoding()
 
         Try
             'create Request
@@ -92,7 +91,7 @@ Public NotInheritable Class FormUpload
             objRequest.ServicePoint.Expect100Continue = False
             If objRequest.Method = "POST" Then
                 objRequest.ContentType = "application/xml"
-                Dim data1 As Byte() = asciiEnc.GetBytes(POSTdata)
+                Dim data1 As Byte() = defaultEncoding.GetBytes(POSTdata)
 
                 objRequest.ContentLength = data1.Length
                 Dim newStream As Stream = objRequest.GetRequestStream()
@@ -111,7 +110,6 @@ Public NotInheritable Class FormUpload
         Finally
             objRequest = Nothing
             objResponse = Nothing
-            asciiEnc = Nothing
         End Try
 
     End Function
@@ -120,7 +118,6 @@ Public NotInheritable Class FormUpload
         Dim responseText = String.Empty
 
         Try
-            Dim asciiEnc As ASCIIEncoding = New ASCIIEncoding()
             Dim objRequest As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(URI), System.Net.HttpWebRequest)
 
             log.Info("URI - " & URI & vbCrLf & "JSON - " & content)
@@ -136,11 +133,12 @@ Public NotInheritable Class FormUpload
             objRequest.ContentType = "application/json"
 
             If objRequest.Method = "POST" Then
-                Dim data1 As Byte() = asciiEnc.GetBytes(content)
-                objRequest.ContentLength = content.Length
-                Dim newStream As Stream = objRequest.GetRequestStream()
-                newStream.Write(data1, 0, content.Length)
-                newStream.Close()
+                Dim data1 As Byte() = defaultEncoding.GetBytes(content)
+                objRequest.ContentLength = data1.Length
+                Using newStream As Stream = objRequest.GetRequestStream()
+                    newStream.Write(data1, 0, data1.Length)
+                    newStream.Close()
+                End Using
             End If
 
             Dim responseWatch = New System.Diagnostics.Stopwatch()
