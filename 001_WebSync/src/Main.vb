@@ -651,7 +651,7 @@ Module Main
                         Try
                             getZip.doZip(BackupDirName, True)
                         Catch ex1 As Exception
-                            log.Error(ex.Message, ex)
+                            log.Error(ex1.Message, ex1)
                             Return
                         End Try
                     Else
@@ -809,7 +809,7 @@ Module Main
                                     Directory.Delete(chunkdir, True)
                                     log.Info("Directory Deleted - " + chunkdir)
                                 End If
-                                qry = "UPDATE WSYNC_OUTBOUND_HDR SET WOH_FILE_DELETED='D' WHERE WOH_FILE_NAME LIKE ('" + Replace(oldfiles, "'", "''") + "')"
+                                qry = "UPDATE WSYNC_OUTBOUND_HDR SET WOH_FILE_DELETED='D' WHERE WOH_FILE_NAME LIKE ('" + Replace(oldfiles + ".zip", "'", "''") + "')"
                                 conObject.ExecuteQry(qry, True, Nothing, 30)
                             Catch ex As Exception
                                 log.Error("old file delete scope : " + ex.Message)
