@@ -137,7 +137,10 @@ Public Class classConnection
 
             If (count) Then
                 For Each kp As KeyValuePair(Of String, String) In output
-                    Dim paramOutput As New SqlClient.SqlParameter(kp.Key, SqlDbType.NVarChar, 200)
+                    Dim paramOutput As Object = SQLCMD.CreateParameter()
+                    paramOutput.ParameterName = kp.Key
+                    paramOutput.DbType = DbType.String
+                    paramOutput.Size = 200
                     paramOutput.Direction = ParameterDirection.Output
                     SQLCMD.Parameters.Add(paramOutput)
                 Next
@@ -287,7 +290,9 @@ Public Class classConnection
     ''' </summary>
     Public Function QryArrValues(ByVal Qry As String) As String
         QryArrValues = ""
-        With GetDataTable(Qry)
+        Dim dt As DataTable = GetDataTable(Qry)
+        If dt Is Nothing Then Exit Function
+        With dt
             For i As Integer = 0 To .Rows.Count - 1
                 QryArrValues &= Convert.ToString(.Rows(i).Item(0)) & ","
             Next
