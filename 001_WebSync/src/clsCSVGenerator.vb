@@ -53,11 +53,11 @@ Public Class clsCSVGenerator
                                     ' A Nothing buffer makes GetBytes return the field's full
                                     ' length without copying data.
                                     Dim fieldSize As Long = dtSource.GetBytes(fieldOrdinal, 0, Nothing, 0, 0)
-                                    ' VB array bounds are upper indexes, so this holds fieldSize +
-                                    ' 1 bytes; TrimEnd removes the extra trailing zero.
-                                    Dim ret = New Byte(fieldSize) {}
+                                    ' VB array bounds are upper indexes, so this holds exactly
+                                    ' fieldSize bytes.
+                                    Dim ret = New Byte(fieldSize - 1) {}
                                     dtSource.GetBytes(fieldOrdinal, 0, ret, 0, fieldSize)
-                                    csvData.WriteField(ByteArrayToString(TrimEnd(ret)), True)
+                                    csvData.WriteField(ByteArrayToString(ret), True)
 
                                 ElseIf IsDBNull(dtSource.GetValue(i)) Then
                                     csvData.WriteField("", False)
@@ -86,14 +86,6 @@ Public Class clsCSVGenerator
         Finally
 
         End Try
-    End Function
-
-    Public Shared Function TrimEnd(ByVal array__1() As Byte) As Byte()
-        ' If every byte is zero, lastIndex is -1 and the array is resized to empty. Example:
-        ' {&H0A, &HFF, 0, 0} becomes {&H0A, &HFF}.
-        Dim lastIndex As Integer = Array.FindLastIndex(Of Byte)(array__1, Function(b As Byte) b <> 0)
-        Array.Resize(Of Byte)(array__1, lastIndex + 1)
-        Return array__1
     End Function
 
     Public Shared Function ByteArrayToString(ba As Byte()) As String
