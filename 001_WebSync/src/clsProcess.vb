@@ -303,8 +303,8 @@ Public Class clsProcess
             log.Info("Over all Time taken for Generate Masters : " + (sw.ElapsedMilliseconds / 1000).ToString())
             Return True
 
-        Catch ex As SqlClient.SqlException
-            If mainTRans IsNot Nothing Then
+        Catch ex As Exception
+            If mainTRans IsNot Nothing AndAlso mainTRans.Connection IsNot Nothing Then
                 mainTRans.Rollback()
 
             End If
@@ -334,8 +334,11 @@ Public Class clsProcess
             post_websync_log("Error", "Data generation", "Database is having issue [column selection failed].  Please verify the log.", "", "")
             Return False
         Else
-            ' A table absent from sys.tables returns False without rollback, and doProcess stops.
+            ' A table absent from sys.tables rolls back and returns False, and doProcess stops.
             If _dt.Rows.Count = 0 Then
+                If _tans IsNot Nothing Then
+                    _tans.Rollback()
+                End If
 
                 log.Info("TableName : " + tablename + " not available .")
                 Return False
@@ -384,6 +387,10 @@ Public Class clsProcess
                 sw.Start()
                 Dim c As New clsCSVGenerator(dr, _dt, ExpFilePath)
                 If Not c.doProcess() Then
+                    dr.Close()
+                    If _tans IsNot Nothing Then
+                        _tans.Rollback()
+                    End If
                     Return False
                 End If
                 sw.Stop()
@@ -419,7 +426,13 @@ Public Class clsProcess
 
             End If
         Catch ex As Exception
-            log.Info("TableName : " + tablename + " not available .")
+            log.Error("TableName : " + tablename + " Exception : " + ex.ToString)
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then
+                dr.Close()
+            End If
+            If _tans IsNot Nothing AndAlso _tans.Connection IsNot Nothing Then
+                _tans.Rollback()
+            End If
             Return False
 
         Finally
