@@ -276,7 +276,7 @@ Public Class clsUpload
         coninstance = Nothing
     End Sub
     ''' <summary>
-    ''' Writes the status, status code and server message of parts 1 to chunkCnt onto existing
+    ''' Writes the status, status code and server message of the sent parts among 1 to chunkCnt onto existing
     ''' detail rows. With no internet nothing is written here, and the rows keep what the upload
     ''' loop stored.
     ''' </summary>
@@ -296,6 +296,7 @@ Public Class clsUpload
                 Exit Sub
             End If
             For i As Integer = 1 To chunkCnt
+                If Not has_sts.ContainsKey(i) Then Continue For
                 chunkfileName = has_chunksfileName(i)
                 sqlcode = has_stscode(i)
                 sqlstatus = has_sts(i)
@@ -359,7 +360,7 @@ Public Class clsUpload
                 to_version = result.Rows(0)("cls_to_version")
             Else
                 log.Info("No pending lock entry available")
-                Return New KeyValuePair(Of Integer, String)(0, "No pending lock entry available")
+                Return New KeyValuePair(Of Integer, String)(105, "No pending lock entry available")
             End If
         End If
         Dim md5Obj As MD5 = MD5.Create()
@@ -433,7 +434,10 @@ Public Class clsUpload
             log.Info("post Restored timeStamp API Time taken" & (sw.ElapsedMilliseconds/1000))
             ' When the request fails the key is Nothing, reading its status throws, and the Catch
             ' returns False.
-            If returnData.key.StatusCode = HttpStatusCode.OK Then
+            Dim isOk As Boolean = (returnData.key.StatusCode = HttpStatusCode.OK)
+            returnData.Value.Close()
+            returnData.key.Close()
+            If isOk Then
                 Return True
             Else
                 Return False
@@ -501,6 +505,7 @@ Public Class clsUpload
                 stCode = response.StatusCode
                 Console.Write("Errorcode: {0}", response.StatusDescription)
                 Console.Write("Errorcode: {0}", CType(CInt(response.StatusCode), String))
+                response.Close()
             Else
                 Console.Write("Error: {0}", webex.Status.ToString())
             End If
@@ -583,6 +588,7 @@ Public Class clsUpload
 
                 dx.ExecuteQry("UPDATE WEBSYNC_LAST_SYNC_STATUS SET WLS_LASTSYNC_DT='" + Replace(dtx, "'", "''") + "'", True, Nothing, 30)
                 Main.post_websync_log("Info", "Data sync", "last data sync is success", "", "")
+                Return True
             End If
         Catch ex As Exception
             log.Error(ex.Message)
@@ -662,6 +668,9 @@ Public Class clsUpload
                                     lastSyncts.Add(objJsonArr(timeStmp).Item("name").ToString().ToLower(), objJsonArr(timeStmp).SelectToken("ts"))
                                 End If
                             Next
+                            If lastSyncts.GetValues(Main.dbList(dbIndex).DBName.ToString().ToLower()) Is Nothing Then
+                                lastSyncts.Add(Main.dbList(dbIndex).DBName.ToString().ToLower(), 0)
+                            End If
                         Else
                             lastSyncts.Add(Main.dbList(dbIndex).DBName.ToString().ToLower(), 0)
                         End If
@@ -893,8 +902,8 @@ Public Class clsUpload
     End Function
 
     ''' <summary>
-    ''' Starts the server-side patch for the version pair with a PUT. Status codes not listed fall
-    ''' through and return the default pair with Key 0.
+    ''' Starts the server-side patch for the version pair with a PUT. Status codes not listed
+    ''' return 105.
     ''' </summary>
     Public Function RequestServerPatch(ByVal FromVersion As String, ByVal Toversion As String) As KeyValuePair(Of Integer, String)
         Dim strUrl As String = Main.upgradeServerPath + "/upgrader/user/" + cuLd_customerId + "/product/" + culd_prodname.ToString().ToLower()
@@ -922,6 +931,8 @@ Public Class clsUpload
                 Return New KeyValuePair(Of Integer, String)(503, "Sorry, Server is under maintenance! Please try after few minutes.")
             ElseIf keyValuePair.Key.StatusCode = 505 Then
                 Return New KeyValuePair(Of Integer, String)(505, "Product version mismatch - " & keyValuePair.Key.ReasonPhrase)
+            Else
+                Return New KeyValuePair(Of Integer, String)(105, keyValuePair.Key.ReasonPhrase)
             End If
         Catch ex As Exception
             log.Error(ex.Message)
@@ -1104,6 +1115,8 @@ Public Class clsUpload
                     Return New KeyValuePair(Of Integer, String)(500, "Unexpect connectplus error - " & keyValuePair.Key.ReasonPhrase)
                 ElseIf keyValuePair.Key.StatusCode = 505 Then
                     Return New KeyValuePair(Of Integer, String)(505, "Product version mismatch - " & keyValuePair.Key.ReasonPhrase)
+                Else
+                    Return New KeyValuePair(Of Integer, String)(105, keyValuePair.Key.ReasonPhrase)
                 End If
             End If
         Catch ex As Exception
@@ -1136,6 +1149,8 @@ Public Class clsUpload
                     Return New KeyValuePair(Of Integer, String)(500, "Unexpect connectplus error - " & keyValuePair.Key.ReasonPhrase)
                 ElseIf keyValuePair.Key.StatusCode = 505 Then
                     Return New KeyValuePair(Of Integer, String)(505, "Product version mismatch - " & keyValuePair.Key.ReasonPhrase)
+                Else
+                    Return New KeyValuePair(Of Integer, String)(105, keyValuePair.Key.ReasonPhrase)
                 End If
             End If
         Catch ex As Exception
