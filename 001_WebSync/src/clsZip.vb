@@ -32,7 +32,7 @@ Public Class clsZip
         createChunuktheFiles = False
         Try
 
-            Dim fs As FileStream = New FileStream(ZipFile, FileMode.Open, FileAccess.Read)
+            Using fs As FileStream = New FileStream(ZipFile, FileMode.Open, FileAccess.Read)
             Dim chunkNos, chunkLen As Integer
             ' The quotient is rounded up, so no chunk is longer than length. For 2500 bytes and a
             ' length of 1000, that is 3 chunks of 834 bytes.
@@ -50,7 +50,7 @@ Public Class clsZip
                 Dim extension As String = Path.GetExtension(ZipFile)
                 ' Parts are named like "a.00000.zip.tmp". The five-digit index keeps name order
                 ' equal to byte order up to 100000 parts.
-                Dim ofs As FileStream = New FileStream(TargetDiretory & "\" & file & "." & i.ToString().PadLeft(5, "0") & extension & ".tmp", FileMode.Create, FileAccess.Write)
+                Using ofs As FileStream = New FileStream(TargetDiretory & "\" & file & "." & i.ToString().PadLeft(5, "0") & extension & ".tmp", FileMode.Create, FileAccess.Write)
                 Dim tmp As Integer = 0
                 Dim data(chunkLen - 1) As Byte
                 tmp = fs.Read(data, 0, chunkLen)
@@ -58,9 +58,10 @@ Public Class clsZip
                 If tmp > 0 Then
                     ofs.Write(data, 0, tmp)
                 End If
-                ofs.Close()
+                End Using
             Next
-            fs.Close()
+            End Using
+            createChunuktheFiles = True
 
         Catch ex As Exception
             ' Failures are only logged, and the result stays False.
