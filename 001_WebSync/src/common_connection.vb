@@ -35,7 +35,7 @@ Public Module common_connection
                 con.connectionString = "Provider=SQLNCLI11;Data Source=(localdb)\mygft;Initial Catalog=" & dbName & ";Integrated Security=SSPI"
             Else
                 con = New SqlConnection
-                con.connectionstring = "User id=" & sql_username & ";password=" & sql_password & ";Initial Catalog=" & dbName & ";connect timeout=180;data source=" & sql_datasource_name & ""
+                con.connectionstring = "User id=" & sql_username & ";password=" & sql_password & ";Initial Catalog=" & dbName & ";connect timeout=180;data source=" & iName & ""
             End If
 
             If con IsNot Nothing Then
@@ -56,7 +56,7 @@ Public Module common_connection
             If Trim(UCase(env)) = "VB.NET" Then
                 getConnectionString = "User ID=" & sql_username & "; Password=" & sql_password & ";Initial Catalog=" & DB_name & ";Data Source=" & sql_datasource_name & ""
             ElseIf Trim(UCase(env)) = "VB" Then
-                If sql_type = "localdb" Then
+                If LCase(sql_type) = "localdb" Then
                     getConnectionString = "Provider=SQLNCLI11;Data Source=(localdb)\mygft;Integrated Security=SSPI;Initial Catalog=" & DB_name
                 Else
                     getConnectionString = "Provider=sqloledb.1;Persist Security Info=true; User id=" & sql_username & ";password=" & sql_password & ";Initial Catalog=" & DB_name & ";data source=" & sql_datasource_name & ""
