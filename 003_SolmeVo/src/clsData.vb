@@ -66,10 +66,12 @@ Public Class clsData
             ' With no ";" after the key, the piece runs to the end of the command line.
             If EndPos = 0 Then EndPos = Len(PrintConnection) + 1
             StrServerName = Mid(PrintConnection, IsStrPresent, Val(EndPos - IsStrPresent))
+        Else
+            StrServerName = "data source=" & DBServerName
         End If
 
-        ' The server piece goes last. When the command line has no "data source=", nothing names
-        ' the server.
+        ' The server piece goes last. When the command line has no "data source=", the default
+        ' server name is used.
         Return "user id=" & DBUid & ";password=" & DBPwd & ";initial catalog=" & DBName & ";" & StrServerName
     End Function
 
