@@ -57,7 +57,7 @@ Public Class frmAppointmentGrouping
 
         Dim day As Infragistics.Win.UltraWinSchedule.Day = Me.ultraCalendarInfo1.ActiveDay
         ' Falls back to today when no day is active.
-        _date = IIf(day IsNot Nothing, day.Date, Date.Today)
+        _date = If(day IsNot Nothing, day.Date, Date.Today)
 
         Select Case e.Tool.Key
             Case "Options"
@@ -303,7 +303,7 @@ Public Class frmAppointmentGrouping
         End If
 
         If Me.ultraDayView1.Visible Then
-            Dim _date As Date = IIf(Me.ultraCalendarInfo1.ActiveDay IsNot Nothing, Me.ultraCalendarInfo1.ActiveDay.Date, Date.Today)
+            Dim _date As Date = If(Me.ultraCalendarInfo1.ActiveDay IsNot Nothing, Me.ultraCalendarInfo1.ActiveDay.Date, Date.Today)
             ' The view scrolls only when the owner's column for the active day is not already
             ' shown.
             If Not Me.ultraDayView1.IsColumnInView(_date, owner) Then
@@ -467,7 +467,7 @@ Public Class frmAppointmentGrouping
 
     Private Sub SelectActiveDay()
         Me.ultraCalendarInfo1.SelectedDateRanges.Clear()
-        Dim _date As Date = IIf(Me.ultraCalendarInfo1.ActiveDay IsNot Nothing, Me.ultraCalendarInfo1.ActiveDay.Date, Date.Today)
+        Dim _date As Date = If(Me.ultraCalendarInfo1.ActiveDay IsNot Nothing, Me.ultraCalendarInfo1.ActiveDay.Date, Date.Today)
         ' this can be used to select a day
         Me.ultraCalendarInfo1.SelectedDateRanges.Add(_date, 0)
     End Sub
