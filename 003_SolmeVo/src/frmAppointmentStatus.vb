@@ -51,7 +51,7 @@ Public Class frmAppointmentStatus
             End With
 
         Catch ex As Exception
-
+            MsgBox("Load_appointments:: " & ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -156,12 +156,14 @@ Public Class frmAppointmentStatus
 
                 If grdHdr.Rows.Count > 0 Then
                     If grdHdr.ActiveRow.Index < 0 Then Exit Sub
-                    .Rows(0).Activate()
-                    .Rows(0).Cells(0).Activate()
+                    If .Rows.Count > 0 Then
+                        .Rows(0).Activate()
+                        .Rows(0).Cells(0).Activate()
+                    End If
 
                 End If
 
-                If grdHdr.Rows(grdHdr.ActiveRow.Index).Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit Then
+                If grdHdr.Rows.Count > 0 AndAlso grdHdr.Rows(grdHdr.ActiveRow.Index).Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit Then
                     For Each row As Infragistics.Win.UltraWinGrid.UltraGridRow In .Rows
                         row.Activation = Infragistics.Win.UltraWinGrid.Activation.NoEdit
                     Next
@@ -170,7 +172,7 @@ Public Class frmAppointmentStatus
             End With
 
         Catch ex As Exception
-
+            MsgBox("Load_Details:: " & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -319,11 +321,16 @@ Public Class frmAppointmentStatus
             e.Cell.Row.Cells("Status").Value = m_dropdownRow.Cells("Status").Value
         Catch ex As Exception
             db.Rollback_Tran()
+            e.Cell.CancelUpdate()
+            e.Cell.Row.Activation = Infragistics.Win.UltraWinGrid.Activation.AllowEdit
+            MsgBox("grdHdr_AfterCellListCloseUp:: " & ex.Message, MsgBoxStyle.Critical)
+        Finally
+            m_dropdownRow = Nothing
         End Try
 
         e.Cell.Row.GetUIElement.Invalidate(True)
-        grdDetails.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
-        grdDetails.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.Update)
+        grdHdr.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ExitEditMode)
+        grdHdr.PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.Update)
 
     End Sub
 
@@ -392,6 +399,8 @@ Public Class frmAppointmentStatus
 
         Catch ex As Exception
             MsgBox("grdDetails_AfterCellListCloseUp:: Invalid operation. ", MsgBoxStyle.Critical)
+        Finally
+            m_dropdownRow = Nothing
         End Try
 
     End Sub
@@ -462,7 +471,7 @@ Public Class frmAppointmentStatus
             End If
 
         Catch ex As Exception
-            MsgBox("Please select ticket to print", MsgBoxStyle.Information)
+            MsgBox("cmdPrintTicket_Click:: " & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
