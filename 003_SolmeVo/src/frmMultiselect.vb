@@ -3,6 +3,7 @@ Imports Infragistics.Win.UltraWinGrid
 
 Public Class frmmultiSelect
     Dim tbl_cat As DataTable
+    Dim blnEnterLeftFilterRow As Boolean
 
     Public Sub New()
         MyBase.New()
@@ -109,6 +110,7 @@ Public Class frmmultiSelect
                         .PerformAction(UltraWinGrid.UltraGridAction.ToggleFilterRowOff)
                         .PerformAction(UltraWinGrid.UltraGridAction.BelowFromCell)
                         e.Handled = True
+                        blnEnterLeftFilterRow = (e.KeyCode = Keys.Enter)
                     Case Else
 
                 End Select
@@ -117,6 +119,10 @@ Public Class frmmultiSelect
     End Sub
 
     Private Sub grdSeaarch_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grdSeaarch.KeyUp
+        If e.KeyCode = Keys.Enter AndAlso blnEnterLeftFilterRow Then
+            blnEnterLeftFilterRow = False
+            Exit Sub
+        End If
         With grdSeaarch
             If (e.KeyCode = Keys.Down Or e.KeyCode = Keys.Enter) And .Rows.FilterRow.Activated Then
                 e.SuppressKeyPress = True
