@@ -59,7 +59,7 @@ Public Class frmOptions
             .ActiveRow = .Rows(0)
             .ActiveCell = .ActiveRow.Cells(1)
             'init active cell
-            .PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.ToggleCheck)
+            .PerformAction(Infragistics.Win.UltraWinGrid.UltraGridAction.EnterEditMode)
             ' Sums only the four visible columns; widths 90, 70, 80 and 80 give 324.
             .Width = .DisplayLayout.Bands(0).Columns(0).Width + .DisplayLayout.Bands(0).Columns(1).Width + .DisplayLayout.Bands(0).Columns(2).Width + .DisplayLayout.Bands(0).Columns(3).Width + 4
             ' Eight row heights cover the header and seven days; a row height of 20 gives 156.
