@@ -53,16 +53,16 @@ Public Class frmOwners
 
         ' Initialize the selected owner
         If Not owner Is Nothing Then
-            ' Called directly because if owner is already at index 0, the SelectedIndex assignment
-            ' below changes nothing and raises no event. Otherwise the assignment re-runs
+            ' Called directly on a match because if owner is already at index 0, the SelectedIndex
+            ' assignment below changes nothing and raises no event. Otherwise the assignment re-runs
             ' InitializeEditPanel through the event.
-            InitializeEditPanel(owner)
             Dim i As Integer
             For i = 0 To lstOwners.Items.Count - 1
                 Dim temp As OwnerListItem = CType(lstOwners.Items(i), OwnerListItem)
                 ' Matched by reference, so an owner that is not in CalendarInfo.Owners leaves the
                 ' first item selected.
                 If Not temp Is Nothing AndAlso temp.Owner Is owner Then
+                    InitializeEditPanel(owner)
                     lstOwners.SelectedIndex = i
                     Exit For
                 End If
@@ -113,7 +113,7 @@ Public Class frmOwners
 
         If clickedButton Is cmdOk Then
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
-        Else
+        ElseIf clickedButton Is cmdCancel Then
             Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
         End If
 
@@ -125,7 +125,9 @@ Public Class frmOwners
             Else
                 ' Rebuilt so each item's text reflects the saved values. Passing False means this
                 ' call does not reselect index 0.
+                Dim selectedIndex As Integer = lstOwners.SelectedIndex
                 PopulateList(False)
+                lstOwners.SelectedIndex = selectedIndex
             End If
         ElseIf clickedButton Is cmdCancel Then
             Me.Close()
