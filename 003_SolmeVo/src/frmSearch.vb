@@ -224,7 +224,7 @@ Public Class frmSearch
 
 
         ' Enter on a data row returns the active row's code and name and closes the form.
-        If tbl_cat.Rows.Count > 0 And e.KeyCode = Keys.Enter Then
+        If tbl_cat IsNot Nothing AndAlso tbl_cat.Rows.Count > 0 And e.KeyCode = Keys.Enter Then
             Search_Filter._Return_Code = Val(grdSeaarch.ActiveRow.Cells(Search_Filter._Search_Code_Field).Value)
             Search_Filter._Return_Name = grdSeaarch.ActiveRow.Cells(Search_Filter._Search_Name_Field).Value.ToString
             Me.Close()
