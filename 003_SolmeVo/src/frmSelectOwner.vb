@@ -60,5 +60,6 @@ Public Class frmSelectOwner
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         ' Clearing the selection makes SelectedOwner return Nothing.
         Me.lstOwners.SelectedIndex = -1
+        Me.Close()
     End Sub
 End Class
