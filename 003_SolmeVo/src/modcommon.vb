@@ -111,11 +111,12 @@ Module modcommon
             If strservername.Trim.Length = 0 Then
                 strservername = "localhost"
             End If
-            Dim client As New System.Net.Sockets.TcpClient()
+            Using client As New System.Net.Sockets.TcpClient()
             ' Any connect failure is swallowed by the empty Catch, and the caller gets no result
             ' either way.
             client.Connect(strservername, 6868)
             client.Close()
+            End Using
         Catch ex As Exception
         End Try
     End Sub
