@@ -57,8 +57,8 @@ Public Class JoinDialog
         Dim idx As Integer = _col1.SelectedIndex
 
         Try
-            ' A table or column name containing a dot splits into more than two parts, leaving
-            ' both names empty, so pkTable keeps its earlier value.
+            ' A table or column name containing a dot splits into more than two parts, so the
+            ' names are then matched against the known tables instead.
             Dim splitarray As String() = _col1.Items(_col1.SelectedIndex).ToString().Split(".")
             Dim columnName As String = ""
             Dim tableName As String = ""
@@ -66,6 +66,8 @@ Public Class JoinDialog
             If splitarray.Length = 2 Then
                 tableName = splitarray(0)
                 columnName = splitarray(1)
+            Else
+                splitItem(_col1.Items(_col1.SelectedIndex).ToString(), tableList, tableName, columnName)
             End If
 
             If tableName.Length > 0 Then
@@ -122,6 +124,10 @@ Public Class JoinDialog
             If splitarray.Length = 2 Then
                 tableName = splitarray(0)
                 columnName = splitarray(1)
+            ElseIf isDefault Then
+                splitItem(_col2.Items(_col2.SelectedIndex).ToString(), New DataTable() {fkTable}, tableName, columnName)
+            Else
+                splitItem(_col2.Items(_col2.SelectedIndex).ToString(), tableList, tableName, columnName)
             End If
 
             If Not isDefault Then
@@ -143,6 +149,17 @@ Public Class JoinDialog
         Else
             MsgBox("One or more required values are not given. Please check!", MsgBoxStyle.Exclamation)
         End If
+    End Sub
+
+    Private Sub splitItem(ByVal item As String, ByVal tables As Generic.IEnumerable(Of DataTable), ByRef tableName As String, ByRef columnName As String)
+        For Each tbl As DataTable In tables
+            Dim prefix As String = tbl.TableName & "."
+            If item.StartsWith(prefix, StringComparison.Ordinal) AndAlso tbl.Columns.Contains(item.Substring(prefix.Length)) Then
+                tableName = tbl.TableName
+                columnName = item.Substring(prefix.Length)
+                Return
+            End If
+        Next
     End Sub
 
     Private Function checkIfAllValuesAreGiven() As Boolean
