@@ -18,9 +18,14 @@ Public NotInheritable Class SplashScreen1
         Dim WS As Double = CDbl(h1 / CDbl(w))
         Dim hs As Double = CDbl(w1 / CDbl(s1))
         With Me.PictureBox1
+            .Left -= .Width * (WS - 1)
+            .Top -= .Height * (hs - 1)
             .Width *= WS
             .Height *= hs
         End With
+        Me.Width *= WS
+        Me.Height *= hs
+        Me.CenterToScreen()
     End Sub
 
     Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
