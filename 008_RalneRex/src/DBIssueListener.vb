@@ -57,7 +57,11 @@ Public Class DBIssueListener
     Public ReadOnly Property ErrorNumber As Integer
         Get
             If errno = Nothing Then Return -1
-            Return CInt(errno)
+            Try
+                Return CInt(errno)
+            Catch ex As Exception
+                Return -1
+            End Try
         End Get
 
     End Property
@@ -325,6 +329,9 @@ Public Class DBIssueListener
             End If
             If database_lst.Count > 0 Then
                 con.runCheckDB(False, database_lst, False)
+            Else
+                con.Close()
+                isProcessing = False
             End If
 
         Catch ex As Exception
