@@ -1,6 +1,8 @@
 Imports System.Xml
 Imports System.Text
 Public Class FrmMenus
+    Private toolTipSummaryFules As ToolTip
+    Private companyLogoImage As System.Drawing.Image
 #Region "Form Activated"
     Private Sub FrmMenus_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
         Try
@@ -20,7 +22,9 @@ Public Class FrmMenus
             End If
             ' Lets pending paint messages run before the log file is read.
             Application.DoEvents()
-            Dim toolTipSummaryFules As ToolTip = New ToolTip()
+            If toolTipSummaryFules Is Nothing Then
+                toolTipSummaryFules = New ToolTip()
+            End If
             Dim xmlSumry As XmlDocument = New XmlDocument()
             xmlSumry.Load(ModCommon.AppPath & "\BackupLog.xml")
             Dim Row As XmlNode
@@ -39,8 +43,6 @@ Public Class FrmMenus
             sb.Append("Time : " & Row.ChildNodes(2).InnerText).AppendLine()
             sb.Append("Type : " & Row.ChildNodes(1).InnerText).AppendLine()
             sb.Append("Link : " & Row.ChildNodes(4).InnerText).AppendLine()
-
-            Dim toolTip1 As ToolTip = New ToolTip()
 
             toolTipSummaryFules.SetToolTip(Me.lblbackuplog, sb.ToString())
         Catch ex As Exception
@@ -73,7 +75,11 @@ Public Class FrmMenus
             Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedSingle
 
             If System.IO.File.Exists(RPOSPath + "\Resources\Logos\Company_Logo.jpg") Then
-                imgcompanylogo.Image = System.Drawing.Image.FromFile(RPOSPath + "\Resources\Logos\Company_Logo.jpg")
+                If companyLogoImage IsNot Nothing Then
+                    companyLogoImage.Dispose()
+                End If
+                companyLogoImage = System.Drawing.Image.FromFile(RPOSPath + "\Resources\Logos\Company_Logo.jpg")
+                imgcompanylogo.Image = companyLogoImage
             End If
 
             ' Docks the form at the bottom right, just above the taskbar. For example, a screen
@@ -197,5 +203,16 @@ Public Class FrmMenus
         Catch ex As Exception
             ModCommon.ErrorLogger("lblrestorehelp_Click", ex.Message, "ADB.log")
         End Try
+    End Sub
+
+    Private Sub FrmMenus_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        If toolTipSummaryFules IsNot Nothing Then
+            toolTipSummaryFules.Dispose()
+            toolTipSummaryFules = Nothing
+        End If
+        If companyLogoImage IsNot Nothing Then
+            companyLogoImage.Dispose()
+            companyLogoImage = Nothing
+        End If
     End Sub
 End Class
