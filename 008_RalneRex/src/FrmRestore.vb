@@ -100,7 +100,7 @@ Public Class FrmRestore
                 Me.Dispose()
                 Return
             End If
-            If e.Alt And e.KeyCode = Keys.F4 And IsRestoreInProgress = False Then
+            If e.Alt And e.KeyCode = Keys.F4 Then
                 e.SuppressKeyPress = True
             End If
 
@@ -223,6 +223,8 @@ Public Class FrmRestore
         ' Both flags and the list are cleared, so a full set must be loaded and confirmed again
         ' before Restore is enabled.
         Dblst.Clear()
+        Me.GrdDb.DataSource = Dblst
+        Me.GrdDb.DataBind()
         Me.GrdDb.Refresh()
         Me.ChkConfirm.Checked = False
         Me.ChkConfirm.Enabled = False
@@ -288,8 +290,8 @@ Public Class FrmRestore
 
         KillApps()
 
-        ' Scheduled backup timers stay off for the whole restore; only the success path turns them
-        ' back on through SetConfigAndTimers.
+        ' Scheduled backup timers stay off for the whole restore; only the success path and a server
+        ' that stays unreachable turn them back on through SetConfigAndTimers.
         FrmMain.TmrFB.Enabled = False
         FrmMain.TmrDB.Enabled = False
         FrmMain.TmrDBCheck.Enabled = False
@@ -380,6 +382,15 @@ Public Class FrmRestore
                                         WriteLog("System does not responded for the queries. So again raising the queries", False, "ADB.log")
                                         Continue While
                                     Else
+                                        cn_restore.Close()
+                                        Me.Cursor = Cursors.Arrow
+                                        IsRestoreInProgress = False
+                                        SetControlsInSchedule(True, "Restore")
+                                        FrmMain.SetConfigAndTimers(True)
+                                        Me.BtnCancel.Enabled = True
+                                        Me.BtnClear.Enabled = True
+                                        Me.ChkConfirm.Checked = False
+                                        Me.ChkConfirm.Enabled = True
                                         MsgBox("Restoring failed due to system does not responded for the queries. Please try again")
                                         Return
                                     End If
@@ -469,10 +480,10 @@ Public Class FrmRestore
                                 WriteLog(LogMsg, True, "ADB.log")
                                 ShowError(ex.Message, 0, msg, True)
 
-                                ' A failed database does not stop the loops. Later rows are still
-                                ' restored, and the finishing steps after the loops still run and
-                                ' report success.
-                                Continue For
+                                ' A failed database stops the restore here; later rows and the
+                                ' finishing steps after the loops do not run.
+                                Me.BtnCancel.Enabled = True
+                                Return
                             Catch ex As Exception
                                 Cursor = Cursors.Arrow
                                 IsRestoreInProgress = False
@@ -489,7 +500,8 @@ Public Class FrmRestore
                                 LogMsg = StrDup(80, "-") & vbNewLine & Now.ToString("dd/MM/yyyy hh:mm:ss tt") & " :: Restoration - Failed " & vbNewLine & StrDup(80, "=")
                                 WriteLog(LogMsg, True, "ADB.log")
                                 ShowError(ex.Message, 0, msg, True)
-                                Continue For
+                                Me.BtnCancel.Enabled = True
+                                Return
                             Finally
                                 cn_restore.Close()
                             End Try
@@ -758,8 +770,8 @@ Public Class FrmRestore
     ''' HdrTimeDiff.
     ''' </summary>
     Public Sub SetTimeDiffHdr(ByVal Filepath As String)
+        Dim cn_VerifyBK As New SqlConnection
         Try
-            Dim cn_VerifyBK As New SqlConnection
             Dim da_VerifyBK As New SqlDataAdapter
             Dim cmd_VerifyBK As New SqlCommand
             cn_VerifyBK = New SqlConnection(common_connection.getConnectionString("master", "VB.NET"))
@@ -772,7 +784,7 @@ Public Class FrmRestore
             da_VerifyBK.Fill(dt_VerifyBK)
 
             ' HdrTimeDiff is cleared here; HdrDbName is only assigned when a header row comes
-            ' back.
+            ' back, and is cleared when the read fails.
             HdrTimeDiff = ""
             If dt_VerifyBK.Rows.Count > 0 Then
                 HdrDbName = Convert.ToString(dt_VerifyBK(0)("DatabaseName"))
@@ -794,6 +806,8 @@ Public Class FrmRestore
             End If
             If cn_VerifyBK.State = ConnectionState.Open Then cn_VerifyBK.Close()
         Catch ex As Exception
+            HdrDbName = ""
+            If cn_VerifyBK.State = ConnectionState.Open Then cn_VerifyBK.Close()
             ErrorLogger("SetTimeDiffHdr", ex.Message, "ADB.log")
             ShowError(ex.Message, 0, "Error occured while backup verfication", True)
         End Try
@@ -961,8 +975,8 @@ Public Class FrmRestore
                             For i = 0 To strResult.Length - 1
 
                                 ' Every file in that folder is read, whatever its extension, and
-                                ' matched by header DatabaseName. The row name still comes from
-                                ' the file name before its first underscore.
+                                ' matched by header DatabaseName. The row name also comes from
+                                ' the header DatabaseName.
                                 For Each Diff_file_info In diffFileDir.GetFiles
 
                                     If FileIO.FileSystem.FileExists(Diff_file_info.FullName) Then
@@ -970,7 +984,7 @@ Public Class FrmRestore
 
                                         SetTimeDiffHdr(DBDiff)
                                         If HdrDbName.ToUpper = strResult(i).ToUpper Then
-                                            strDbname = DBDiff.Substring(DBDiff.LastIndexOf("\") + 1, DBDiff.IndexOf("_", DBDiff.LastIndexOf("\")) - DBDiff.LastIndexOf("\") - 1)
+                                            strDbname = HdrDbName
                                             Dblst.Add(New DbDetails(strDbname, HdrTimeDiff, DBDiff))
                                             IsDiffLoaded = True
                                         End If
