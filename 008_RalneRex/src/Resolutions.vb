@@ -10,7 +10,7 @@ Public Class Resolutions
 
             resolutionxml = New XmlDocument()
 
-            resolutionxml.LoadXml(GetResourceTextFile("XMLFile1.xml"))
+            resolutionxml.LoadXml(GetResourceTextFile("IssueResolutions.xml"))
 
             If isSolved Then
                 ' problem is placed inside a single-quoted XPath literal, so it must not contain
@@ -147,7 +147,7 @@ Public Class Resolutions
             Dim result As String = ""
             ' The resource is looked up under this type's namespace. On failure this function logs
             ' and returns Nothing, and LoadXml then throws into the Load catch.
-            Using sr As Stream = Me.GetType().Assembly.GetManifestResourceStream(Me.GetType(), "IssueResolutions.xml")
+            Using sr As Stream = Me.GetType().Assembly.GetManifestResourceStream(Me.GetType(), filename)
                 Using sr2 As New StreamReader(sr)
                     result = sr2.ReadToEnd()
                 End Using
