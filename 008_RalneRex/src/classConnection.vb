@@ -134,14 +134,15 @@ Public Class classConnection
                 End If
 
                 Using sqlcmd As New SqlCommand(strQry, conn)
-                    Dim sdr As SqlDataReader = sqlcmd.ExecuteReader()
-                    Dim dt As New DataTable
-                    dt.Load(sdr)
-                    Dim dtTmp As DataTable = dt
-                    conn.Close()
-                    ' Closing the connection also closes the reader. Returning inside Using
-                    ' disposes the command and leaves the retry loop.
-                    Return dtTmp
+                    Using sdr As SqlDataReader = sqlcmd.ExecuteReader()
+                        Dim dt As New DataTable
+                        dt.Load(sdr)
+                        Dim dtTmp As DataTable = dt
+                        conn.Close()
+                        ' Closing the connection also closes the reader. Returning inside Using
+                        ' disposes the command and leaves the retry loop.
+                        Return dtTmp
+                    End Using
                 End Using
             Catch exSqlException As SqlException
                 ' Retries follow the same handleSqlException rule as GetValueFromTbl.
@@ -177,11 +178,20 @@ Public Class classConnection
 
         Try
             If System.IO.File.Exists(ExeFullPath) Then
-                ' A path that does not exist is skipped without error. Process.Start returns as
-                ' soon as the hidden process is launched.
+                ' A path that does not exist is skipped without error. The call waits for the
+                ' hidden process to exit, or for TimeOutValue milliseconds when one is given.
                 Dim startinfo As New System.Diagnostics.ProcessStartInfo(ExeFullPath)
                 startinfo.WindowStyle = ProcessWindowStyle.Hidden
-                System.Diagnostics.Process.Start(startinfo)
+                Using proc As System.Diagnostics.Process = System.Diagnostics.Process.Start(startinfo)
+                    If proc IsNot Nothing Then
+                        If TimeOutValue > 0 Then
+                            ShellAndWait = proc.WaitForExit(CInt(Math.Min(TimeOutValue, Integer.MaxValue)))
+                        Else
+                            proc.WaitForExit()
+                            ShellAndWait = True
+                        End If
+                    End If
+                End Using
             End If
         Catch ex As Exception
             ErrorLogger("ShellAndWait", ex.Message, "ADB.log")
