@@ -136,6 +136,10 @@ Public Class ClsBackupThread
             m_Args(2) = 0
             m_Args(3) = False
             m_MainWindow.Invoke(m_ErrorNotifier, m_Args)
+        Finally
+            If SQLCONN IsNot Nothing Then
+                SQLCONN.Close()
+            End If
         End Try
     End Sub
 
