@@ -149,9 +149,9 @@ Partial Public Class frmFullScheduling
                 MsgBox("Select any folder")
                 Exit Sub
             End If
-            ' This is a substring test, so a folder whose path appears anywhere in the label text
-            ' counts as already mapped.
-            If lblPrimary.Text <> "" And lblPrimary.Text.Contains(fpath) = True Then
+            ' A folder counts as already mapped when the label holds its path or a folder beneath
+            ' it.
+            If lblPrimary.Text <> "" And (lblPrimary.Text & "\").Contains(fpath & "\") = True Then
                 MsgBox("This path already mapped for primary Backup.")
                 Exit Sub
             End If
@@ -227,6 +227,7 @@ Partial Public Class frmFullScheduling
         reg_version = GetVersionFromRegistry()
         ' Any registry value up to and including 452 is rejected here.
         If reg_version <= 452 Then   '.net framework 4.5.2 or above
+            If rb_gdrive.Checked = False Then Exit Sub
 
             rb_gdrive.Checked = False
             Dim frm_version As Integer = MessageBox.Show("This feature requires Microsoft .net framework 4.5.2 or above which is not installed in your machine. Click OK to open help document.", objAP.pAPP_CompanyName & " database backup", MessageBoxButtons.OKCancel, MessageBoxIcon.Warning)
@@ -282,7 +283,7 @@ Partial Public Class frmFullScheduling
                 gdrive_pic.Visible = True
                 gdrive_logout.Visible = True
             Catch ex As Net.WebException
-
+                ErrorLogger("gdrive_ui", ex.Message, "ADB.log")
             End Try
 
         End If
@@ -307,9 +308,9 @@ Partial Public Class frmFullScheduling
         gdrive_pic.Visible = False
         gdrive_logout.Visible = False
 
-        ' The picture box is disposed here, not only hidden.
+        ' The picture is cleared here, not only hidden.
         gdrive_pic.Image = Nothing
-        gdrive_pic.Dispose()
+        gdrive_pic.ImageLocation = ""
         gdrive_login.Visible = True
         ' The window is hidden while the stored credentials are deleted, then shown again.
         ' DoEvents lets it repaint.
