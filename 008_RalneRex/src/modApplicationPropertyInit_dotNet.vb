@@ -92,6 +92,10 @@ Module modApplicationPropertyInit_dotNet
             regKey = Registry.CurrentUser.OpenSubKey("Software\" & strCompanyName, True)
             If regKey IsNot Nothing Then ihfileName = regKey.GetValue("DEPATH") & "\auth.cfg"
         End If
+        If regKey IsNot Nothing Then
+            regKey.Close()
+            regKey = Nothing
+        End If
         If System.IO.File.Exists(ihfileName) Then
             DealerId = readIniValue(ihfileName, "DEALER", "DealerId")
             DealerName = readIniValue(ihfileName, "DEALER", "DealerName")
