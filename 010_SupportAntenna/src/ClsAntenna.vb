@@ -265,9 +265,11 @@ Public Class ClsAntenna
             If Not RegKey Is Nothing Then
                 gftproxyenable = RegKey.GetValue("ProxyEnable")
                 gftproxyserver = RegKey.GetValue("ProxyServer")
-                If gftproxyenable = "1" AndAlso gftproxyserver.Contains(":") Then
+                RegKey.Close()
+                Dim proxyPort As Integer
+                If gftproxyenable = "1" AndAlso gftproxyserver.Contains(":") AndAlso Integer.TryParse(Right(gftproxyserver, gftproxyserver.Length - gftproxyserver.IndexOf(":") - 1), proxyPort) Then
                     Dim proxy As System.Net.WebProxy = New System.Net.WebProxy(Left(gftproxyserver, gftproxyserver.IndexOf(":")), _
-                                                                CInt(Right(gftproxyserver, gftproxyserver.Length - gftproxyserver.IndexOf(":") - 1)))
+                                                                proxyPort)
                     ' Set the proxy object into the WebRequest object. 
                     request.Proxy = proxy
                 End If
