@@ -15,12 +15,12 @@ Module VersionTest
         Dim rawVersion As String
         Dim versionList As New List(Of Integer)
         ' An empty machine name opens this machine's registry.
-        Using ndpkey As RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
+        Using baseKey As RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, ""), ndpkey As RegistryKey = baseKey.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
 
             For Each versionKeyName As String In ndpkey.GetSubKeyNames()
                 If versionKeyName.StartsWith("v") Then
 
-                    Dim versionKey As RegistryKey = ndpkey.OpenSubKey(versionKeyName)
+                    Using versionKey As RegistryKey = ndpkey.OpenSubKey(versionKeyName)
                     rawVersion = CStr(versionKey.GetValue("Version", ""))
                     Dim spValue As String = versionKey.GetValue("SP", "").ToString()
                     Dim installValue As String = versionKey.GetValue("Install", "").ToString()
@@ -40,7 +40,7 @@ Module VersionTest
 
                     ' No version info; it must be in a child subkey.
                     For Each subKeyName As String In versionKey.GetSubKeyNames()
-                        Dim subKey As RegistryKey = versionKey.OpenSubKey(subKeyName)
+                        Using subKey As RegistryKey = versionKey.OpenSubKey(subKeyName)
                         rawVersion = CStr(subKey.GetValue("Version", ""))
                         If rawVersion <> "" Then
                             ' Without a Version here, SP keeps the earlier key's value.
@@ -58,8 +58,10 @@ Module VersionTest
 
                         End If
 
+                        End Using
                     Next
 
+                    End Using
                 End If
 
             Next
