@@ -104,6 +104,10 @@ Module modApplicationPropertyInit_dotNet
                 AuthPath = regKey.GetValue("DEPATH") & "\auth.cfg"
             End If
         End If
+        If Not regKey Is Nothing Then
+            regKey.Close()
+            regKey = Nothing
+        End If
         ' All seven values are passed together. A key missing from the file arrives as "".
         If IO.File.Exists(AuthPath) Then
             delerId = readIniValue(AuthPath, "DEALER", "DealerId")
