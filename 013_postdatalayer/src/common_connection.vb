@@ -99,7 +99,11 @@ Public Module common_connection
         Try
             If Trim(UCase(env)) = "VB.NET" Then
 
-                connstr = "User ID=" & sql_username & "; Password=" & sql_password & ";Initial Catalog=" & DB_name & ";Data Source=" & sql_datasource_name & ""
+                If LCase(sql_type) = "localdb" Then
+                    connstr = "Data Source=(localdb)\mygft;Integrated Security=SSPI;Initial Catalog=" & DB_name
+                Else
+                    connstr = "User ID=" & sql_username & "; Password=" & sql_password & ";Initial Catalog=" & DB_name & ";Data Source=" & sql_datasource_name & ""
+                End If
 
             ElseIf Trim(UCase(env)) = "VB" Then
 
@@ -160,6 +164,10 @@ Public Module common_connection
                     iniPath = regkey.GetValue("DEPATH") & "\localdata.ini"
                 End If
             End If
+        End If
+
+        If Not regkey Is Nothing Then
+            regkey.Close()
         End If
 
         If File.Exists(iniPath) Then
