@@ -109,6 +109,10 @@ Public Module modApplicationPropertyInit_dotNet
                     sinipath = regKey.GetValue("DEPATH") & "\auth.cfg"
                 End If
             End If
+            If Not regKey Is Nothing Then
+                regKey.Close()
+                regKey = Nothing
+            End If
         End If
 
         If File.Exists(sinipath) Then
