@@ -107,7 +107,7 @@ Public Module common_connection
 
             ElseIf Trim(UCase(env)) = "VB" Then
 
-                If sql_type = "localdb" Then
+                If LCase(sql_type) = "localdb" Then
                     connstr = "Provider=SQLNCLI11;Data Source=(localdb)\mygft;Integrated Security=SSPI;Initial Catalog=" & DB_name
                 Else
                     connstr = "Provider=sqloledb.1;Persist Security Info=true; User id=" & sql_username & ";password=" & sql_password & ";Initial Catalog=" & DB_name & ";data source=" & sql_datasource_name & ""
