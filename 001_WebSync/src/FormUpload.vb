@@ -94,9 +94,10 @@ Public NotInheritable Class FormUpload
                 Dim data1 As Byte() = defaultEncoding.GetBytes(POSTdata)
 
                 objRequest.ContentLength = data1.Length
-                Dim newStream As Stream = objRequest.GetRequestStream()
-                newStream.Write(data1, 0, data1.Length)
-                newStream.Close()
+                Using newStream As Stream = objRequest.GetRequestStream()
+                    newStream.Write(data1, 0, data1.Length)
+                    newStream.Close()
+                End Using
             End If
 
             'Get response

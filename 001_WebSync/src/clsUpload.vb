@@ -488,9 +488,10 @@ Public Class clsUpload
                 ' ASCII to arrive intact.
                 Dim postBytes As Byte() = encoding.GetBytes(POSTdata)
                 requestwebApi.ContentLength = postBytes.Length
-                Dim requestStream As Stream = requestwebApi.GetRequestStream()
-                requestStream.Write(postBytes, 0, postBytes.Length)
-                requestStream.Close()
+                Using requestStream As Stream = requestwebApi.GetRequestStream()
+                    requestStream.Write(postBytes, 0, postBytes.Length)
+                    requestStream.Close()
+                End Using
             End If
             Dim requestWatch As New Stopwatch
             requestWatch.Start()
