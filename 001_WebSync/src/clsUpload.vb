@@ -458,7 +458,7 @@ Public Class clsUpload
     Public Function connectWebRequest(ByVal URL As String, ByVal method As String, ByVal POSTdata As String, ByVal api_auth_key As String, Optional contentType As String = "xml") As KeyValuePair(Of Object, StreamReader)
         Dim requestwebApi As HttpWebRequest
         Dim webresponseserver As HttpWebResponse
-        Dim encoding As New ASCIIEncoding
+        Dim encoding As New UTF8Encoding
         ' stCode is a String, so this stores "0".
         stCode = 0
         Try
@@ -484,8 +484,7 @@ Public Class clsUpload
                 If contentType = "xml" Then
                     requestwebApi.ContentType = "application/xml"
                 End If
-                ' ASCIIEncoding turns each non-ASCII character into "?", so the body must be plain
-                ' ASCII to arrive intact.
+                ' The body is sent as UTF-8, so non-ASCII characters arrive intact.
                 Dim postBytes As Byte() = encoding.GetBytes(POSTdata)
                 requestwebApi.ContentLength = postBytes.Length
                 Using requestStream As Stream = requestwebApi.GetRequestStream()
