@@ -1,4 +1,5 @@
 Imports System.Collections.Specialized
+Imports System.Data.SqlClient
 Imports System.IO
 Imports Xunit
 
@@ -55,6 +56,7 @@ Public Class WebSyncTests
         ' After a restore the cloud holds RPOS7's timestamp, so INIT_UNSYNC has rows changed since then to record.
         Exec("INSERT INTO LASTRESTORETIMESTAMP VALUES ('RPOS7', '1', '1')")
         afterRestoreLastSyncTSUpdate()
+        Assert.True(New clsUpload("RPOS7", customerId, apiKey, versionInfo, mode).LastSyncDt())
         Assert.Equal(0, Connector("INIT_LOCK", "7.0.12", "7.0.13"))
         Assert.Equal("PENDING", Scalar("SELECT CLS_LOCK_STATUS FROM CONNECT_LOCK_STATUS"))
         Assert.Equal(0, Connector("CHK_LOCK_STS"))
@@ -64,6 +66,8 @@ Public Class WebSyncTests
         ' The cloud keeps one upgrade lock: another is refused (409), and a failure is what the status file records.
         Assert.Equal(105, Connector("INIT_LOCK", "7.0.13", "7.0.14"))
         Assert.Contains("StatusCode=105", File.ReadAllText(statusFile))
+        ' Releasing a lock the cloud does not hold (404) is no success.
+        Assert.Equal(105, New clsUpload("RPOS7", customerId, apiKey, versionInfo, mode).releaseLock(999999).Key)
         Assert.Equal(0, Connector("DATA_RESET_INIT", "7.0.12", "FULL"))
         Assert.Equal("PENDING", Scalar("SELECT CPS_STATUS FROM CONNECT_PDC_STATUS WHERE CPS_VERSION = '7.0.12'"))
     End Sub
@@ -91,11 +95,27 @@ Public Class WebSyncTests
         Directory.CreateDirectory(dir)
         Dim data = Enumerable.Range(0, 2500).Select(Function(i) CByte(i Mod 251)).ToArray()
         File.WriteAllBytes(Path.Combine(dir, "a.zip"), data)
-        Call New clsZip().createChunuktheFiles(Path.Combine(dir, "a.zip"), Path.Combine(dir, "chunks"), 1000)
+        Assert.True(New clsZip().createChunuktheFiles(Path.Combine(dir, "a.zip"), Path.Combine(dir, "chunks"), 1000))
         Dim parts = Directory.GetFiles(Path.Combine(dir, "chunks")).OrderBy(Function(f) f).ToArray()
         Assert.Equal({834L, 834L, 832L}, parts.Select(Function(f) New FileInfo(f).Length))
         Assert.Equal(data, parts.SelectMany(Function(f) File.ReadAllBytes(f)))
         Directory.Delete(dir, True)
+    End Sub
+
+    <Fact>
+    Public Sub ARowVersionEndingInAZeroByteIsExportedWhole()
+        Init()
+        Dim csv = Path.Combine(Install, "rowversion.csv")
+        Dim columns As New DataTable
+        columns.Columns.Add("COLUMNNAME") : columns.Columns.Add("DTYPE")
+        columns.Rows.Add("MSM_TIMESTAMP", "timestamp")
+        Using c As New SqlConnection(Env.Sql.ConnectionString("RPOS7"))
+            c.Open()
+            Dim cmd As New SqlCommand("SELECT @ts AS MSM_TIMESTAMP", c)
+            cmd.Parameters.Add("@ts", SqlDbType.VarBinary, 8).Value = BitConverter.GetBytes(2048L).Reverse().ToArray()
+            Assert.True(New clsCSVGenerator(cmd.ExecuteReader(), columns, csv).doProcess())
+        End Using
+        Assert.Contains("""\x0000000000000800""", File.ReadAllText(csv))
     End Sub
 
     ' mono WebSync.exe as the README starts it; it takes the tests' HOME (its registry) and http_proxy (Env.Init).
