@@ -338,7 +338,7 @@ Partial Public Class frmFullScheduling
 
             Dim tempprimpath As String = ModCommon.getPath(True, True)
 
-            If tempprimpath <> "" And lblmonthLocation.Text <> "" And lblmonthLocation.Text.Contains(tempprimpath) Then 'just checking contains might throw error if no path is there in textbox and just pressed Enter key 
+            If tempprimpath <> "" And lblmonthLocation.Text <> "" And (lblmonthLocation.Text & "\").Contains(tempprimpath & "\") Then 'just checking contains might throw error if no path is there in textbox and just pressed Enter key 
 
                 MsgBox("This path already mapped for monthly backup")
                 Exit Sub
@@ -389,7 +389,7 @@ Partial Public Class frmFullScheduling
                 End If
             End If
 
-            If tempsecpath <> "" And lblmonthLocation.Text <> "" And lblmonthLocation.Text.Contains(tempsecpath) Then 'just checking contains might throw error if no path is there in textbox and just pressed Enter key 
+            If tempsecpath <> "" And lblmonthLocation.Text <> "" And (lblmonthLocation.Text & "\").Contains(tempsecpath & "\") Then 'just checking contains might throw error if no path is there in textbox and just pressed Enter key 
 
                 MsgBox("This path already mapped for monthly backup")
                 Exit Sub

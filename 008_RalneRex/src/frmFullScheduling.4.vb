@@ -156,7 +156,7 @@ Partial Public Class frmFullScheduling
                 Exit Sub
             End If
             'Check path already mapped for primary db - end
-            If lblSecondary.Text <> "" And lblSecondary.Text.Contains(fpath) = True Then
+            If lblSecondary.Text <> "" And (lblSecondary.Text & "\").Contains(fpath & "\") = True Then
                 MsgBox("This path already mapped for secondary Backup")
                 Exit Sub
             End If
