@@ -190,6 +190,31 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub ListenerAnswersATextErrorNumber()
+        Dim port = Env.Port()
+        Dim l As New DBIssueListener(port)
+        Dim t = Threading.Tasks.Task.Run(Function() l.beginGettingIncomingRequests())
+        Dim req = Net.WebRequest.Create("http://localhost:" & port & "/?dbname=RPOS7&error=unknown&error_desc=timeout&source=POS")
+        req.Timeout = 15000
+        Using r As New StreamReader(req.GetResponse().GetResponseStream())
+            Assert.Contains("<status>failure</status>", r.ReadToEnd())
+        End Using
+        Assert.False(t.Result)
+    End Sub
+
+    <Fact>
+    Public Sub ListenerTakesTheNextRequestAfterASuspectReportOnHealthyDatabases()
+        LoadConfig()
+        Dim port = Env.Port()
+        Dim l As New DBIssueListener(port)
+        Dim t = Threading.Tasks.Task.Run(Function() l.beginGettingIncomingRequests())
+        Assert.Contains("<status>success</status>", New Net.WebClient().DownloadString("http://localhost:" & port & "/?dbname=RPOS7&error=3420&error_desc=suspect&source=POS"))
+        Assert.True(t.Result)
+        l.processRequest()
+        Assert.False(l.isProcessing)
+    End Sub
+
+    <Fact>
     Public Sub DatabaseListLeavesOutBlankNames()
         LoadConfig()
         config_xml.SelectSingleNode("/dbbackup/databases").AppendChild(config_xml.CreateElement("db"))
