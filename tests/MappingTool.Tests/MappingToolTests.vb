@@ -121,4 +121,12 @@ Public Class MappingToolTests
         f.Output = False
         Assert.Equal("", b.selectStatement)
     End Sub
+
+    <Fact>
+    Public Sub SplashShowsTheWholeGotItButton()
+        Using s As New SplashScreen1
+            s.Show()
+            Assert.True(s.ClientRectangle.Contains(s.PictureBox1.Bounds), s.PictureBox1.Bounds.ToString() & " outside " & s.ClientRectangle.ToString())
+        End Using
+    End Sub
 End Class
