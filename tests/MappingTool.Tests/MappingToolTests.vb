@@ -129,4 +129,20 @@ Public Class MappingToolTests
             Assert.True(s.ClientRectangle.Contains(s.PictureBox1.Bounds), s.PictureBox1.Bounds.ToString() & " outside " & s.ClientRectangle.ToString())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub JoinOnAColumnWhoseNameHasADotUsesThatColumn()
+        os.Tables("Orders").Columns.Add("Item No.", GetType(String))
+        ' Without the column found, the dialog reports the error in a message box, closed at once.
+        Using t As New Timer With {.Interval = 50, .Enabled = True}, d As New JoinDialog(New List(Of DataTable) From {os.Tables("Orders"), os.Tables("Customers")})
+            AddHandler t.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(m) m.Modal).ToList().ForEach(Sub(m) m.Close())
+            d.Show()
+            d._col1.SelectedItem = "Orders.Item No."
+            Assert.Same(os.Tables("Orders").Columns("Item No."), d.pkColumn)
+            d._col1.SelectedItem = "Customers.City"
+            d._col2.SelectedItem = "Orders.Item No."
+            d._btnOk.PerformClick()
+            Assert.Same(os.Tables("Orders").Columns("Item No."), d.fkColumn)
+        End Using
+    End Sub
 End Class
