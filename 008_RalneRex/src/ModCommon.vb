@@ -3169,11 +3169,11 @@ repeat:
         ' Opens the registry key for the .NET Framework entry.
         Dim Lst As New List(Of Integer)
         ' An empty machine name in OpenRemoteBaseKey opens the local registry.
-        Using ndpKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
+        Using baseKey As RegistryKey = RegistryKey.OpenRemoteBaseKey(RegistryHive.LocalMachine, ""), ndpKey As RegistryKey = baseKey.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
 
             For Each versionKeyName In ndpKey.GetSubKeyNames()
                 If versionKeyName.StartsWith("v") Then
-                    Dim versionKey = ndpKey.OpenSubKey(versionKeyName)
+                    Using versionKey As RegistryKey = ndpKey.OpenSubKey(versionKeyName)
                     Dim name = CStr(versionKey.GetValue("Version", ""))
                     Dim sp As String = versionKey.GetValue("SP", "").ToString()
                     Dim install As String = versionKey.GetValue("Install", "").ToString()
@@ -3197,7 +3197,7 @@ repeat:
                         Continue For
                     End If
                     For Each subKeyName As String In versionKey.GetSubKeyNames()
-                        Dim subKey As RegistryKey = versionKey.OpenSubKey(subKeyName)
+                        Using subKey As RegistryKey = versionKey.OpenSubKey(subKeyName)
                         name = CStr(subKey.GetValue("Version", ""))
                         If name <> "" Then
                             sp = subKey.GetValue("SP", "").ToString()
@@ -3219,7 +3219,9 @@ repeat:
 
                             End If
                         End If
+                        End Using
                     Next subKeyName
+                    End Using
                 End If
             Next
             Return Lst.Max
