@@ -267,15 +267,18 @@ Public Class classConnection
         End Try
     End Function
     ''' <summary>
-    ''' Returns True once the process has started, without waiting for it to exit. Returns False
-    ''' when the file does not exist.
+    ''' Waits for the process to exit and returns True, or with a TimeOutValue in milliseconds
+    ''' returns whether it exited in time. Returns False when the file does not exist.
     ''' </summary>
     Public Function ShellAndWait(ByVal ExeFullPath As String, Optional ByVal TimeOutValue As Long = Nothing) As Boolean
         Try
             If System.IO.File.Exists(ExeFullPath) Then
                 Dim psi As ProcessStartInfo = New ProcessStartInfo(ExeFullPath)
                 psi.WindowStyle = ProcessWindowStyle.Hidden
-                Dim P As Process = Process.Start(psi)
+                Using P As Process = Process.Start(psi)
+                    If TimeOutValue > 0 Then Return P.WaitForExit(CInt(Math.Min(TimeOutValue, Integer.MaxValue)))
+                    P.WaitForExit()
+                End Using
                 Return True
             Else
                 Return False
