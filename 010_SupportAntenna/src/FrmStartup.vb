@@ -40,7 +40,7 @@ Public Class FrmStartup
                 postDotNetVersion()
 
                 ' LOCALDB installations do not send database statistics.
-                If fndecript(getLocalData("sqltype", "LOCAL"), "ENCRYPTION_KEY_PLACEHOLDER") <> "LOCALDB" Then
+                If UCase(fndecript(getLocalData("sqltype", "LOCAL"), "ENCRYPTION_KEY_PLACEHOLDER")) <> "LOCALDB" Then
                     uploadDbstatics()
                 End If
 
