@@ -174,7 +174,7 @@ Public Class frmAppointment
     End Sub
 
     Private Sub chkworkweekview_CheckedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkworkweekview.CheckedValueChanged
-        Dim _date As Date = CDate(IIf(Not UltraCalendarInfo1.ActiveDay Is Nothing, UltraCalendarInfo1.ActiveDay.Date, Date.Today))
+        Dim _date As Date = If(Not UltraCalendarInfo1.ActiveDay Is Nothing, UltraCalendarInfo1.ActiveDay.Date, Date.Today)
         If chkworkweekview.Checked Then
             SelectWorkWeek(_date)
         Else
@@ -211,7 +211,7 @@ Public Class frmAppointment
     End Sub
     Private Sub SelectActiveDay()
         UltraCalendarInfo1.SelectedDateRanges.Clear()
-        Dim _date As Date = CDate(IIf(Not UltraCalendarInfo1.ActiveDay Is Nothing, UltraCalendarInfo1.ActiveDay.Date, Date.Today))
+        Dim _date As Date = If(Not UltraCalendarInfo1.ActiveDay Is Nothing, UltraCalendarInfo1.ActiveDay.Date, Date.Today)
         UltraCalendarInfo1.SelectedDateRanges.Add(_date, 0)
     End Sub
     Public Sub set_Business_working_hours()
