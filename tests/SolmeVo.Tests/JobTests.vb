@@ -131,6 +131,25 @@ Public Class JobTests
     End Sub
 
     <Fact>
+    Public Sub LeaveTheFilterRowWithEnter()
+        Using t As New frmTicket
+            t.Show()
+            t.grdGroup.ActiveRow = t.grdGroup.Rows(0)
+            Dialogs.Fire(t, "grdGroup_ClickCell", New ClickCellEventArgs(t.grdGroup.Rows(0).Cells(1)))
+            dlg.Answer(Dialogs.Use(Of frmmultiSelect)(Sub(m)
+                                                          For Each r As UltraGridRow In m.grdSeaarch.Rows : r.Cells("Chk").Value = 0 : Next
+                                                          m.grdSeaarch.Rows(1).Cells("Chk").Value = 1
+                                                          m.grdSeaarch.Rows.FilterRow.Activate()
+                                                          Dialogs.Fire(m, "grdSeaarch_KeyDown", New KeyEventArgs(Keys.Enter))
+                                                          Dialogs.Fire(m, "grdSeaarch_KeyUp", New KeyEventArgs(Keys.Enter))
+                                                          m.cmdOK.PerformClick()
+                                                      End Sub))
+            PickItem(t, "Cut and colour")
+            Assert.Equal({"Hair colour"}, t.grdCart.Rows.Cast(Of UltraGridRow).Select(Function(r) r.Cells("Description").Text))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditASavedTicket()
         SavedTicket(day)
         Using t As New frmTicket
@@ -176,6 +195,26 @@ Public Class JobTests
         Assert.Equal(2, CInt(Q("SELECT tatd_Performed_Emp_Code FROM tbl_App_Ticket_dtl")))
         Assert.Equal(Date.Today.AddHours(10.1), CDate(Q("SELECT tatd_Job_start_Time FROM tbl_App_Ticket_dtl")))
         Assert.Equal("1", Q("SELECT PrintNo FROM printserver..PPTStatus"))
+    End Sub
+
+    <Fact>
+    Public Sub CloseAStatusListWithoutPicking()
+        SavedTicket(Date.Today)
+        Q("INSERT INTO tbl_App_Ticket_hdr (tath_customer_name, tath_Customer_Type, tath_package_fk, tath_amount, tath_App_Status, tath_app_date) " &
+          $"VALUES ('Finn Roe', 0, 0, 300, 'Pending', '{Canon(Date.Today)}')")
+        Using t As New frmTicket
+            t.Show()
+            dlg.Answer(Dialogs.Use(Of frmAppointmentStatus)(
+                Sub(s)
+                    s.udStatus.OnPicked("Check in")
+                    Dialogs.Fire(s, "grdHdr_AfterCellListCloseUp", New CellEventArgs(s.grdHdr.Rows(0).Cells("Status")))
+                    ' The second ticket's list is opened and closed with nothing picked.
+                    Dialogs.Fire(s, "grdHdr_AfterCellListCloseUp", New CellEventArgs(s.grdHdr.Rows(1).Cells("Status")))
+                    s.Close()
+                End Sub))
+            Dialogs.Fire(t, "picStatus_Click")
+        End Using
+        Assert.Equal("Check in,Pending", String.Join(",", Enumerable.Range(1, 2).Select(Function(k) Q($"SELECT tath_App_Status FROM tbl_App_Ticket_hdr WHERE tath_Ticket_Pk = {k}"))))
     End Sub
 
     <Fact>
@@ -251,6 +290,27 @@ Public Class JobTests
             find.SelectedItem = find.ValueList.ValueListItems(1)
             Dialogs.Fire(g, "ultraToolbarsManager1_ToolValueChanged", New Infragistics.Win.UltraWinToolbars.ToolEventArgs(find))
             Assert.Equal("(Find An Owner)", find.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ApplyThenOkAnOwner()
+        Dim afterApply As DialogResult
+        Using t As New frmTicket
+            t.Show()
+            Dialogs.Fire(t, "picAppointments_Click")
+            Dim g = Application.OpenForms.OfType(Of frmAppointmentGrouping).Single()
+            dlg.Answer(Dialogs.Use(Of frmOwners)(
+                Sub(o)
+                    o.txtName.Text = "Cara"
+                    o.cmdApply.PerformClick()
+                    afterApply = o.DialogResult
+                    o.txtEmailAddress.Text = "cara@example.com"
+                    o.cmdOk.PerformClick()
+                End Sub))
+            Dialogs.Fire(g, "ultraToolbarsManager1_ToolClick", New Infragistics.Win.UltraWinToolbars.ToolClickEventArgs(g.ultraToolbarsManager1.Tools.Item("AddOwner")))
+            Assert.Equal(DialogResult.None, afterApply)
+            Assert.Equal("Cara|cara@example.com", g.ultraCalendarInfo1.Owners(2).Name & "|" & g.ultraCalendarInfo1.Owners(2).EmailAddress)
         End Using
     End Sub
 
