@@ -4,19 +4,18 @@ Public NotInheritable Class SplashScreen1
     Private Sub SplashScreen1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         _version.Text = Application.ProductVersion
 
-        Dim w1, h1, s1 As Integer
+        Dim screenHeight, screenWidth, formHeight As Integer
 
-        Dim w As Integer = Me.Width
-        s1 = Me.Height
+        Dim formWidth As Integer = Me.Width
+        formHeight = Me.Height
 
-        ' h1 takes the screen width and w1 the screen height, the reverse of their names.
-        h1 = Screen.PrimaryScreen.Bounds.Width
-        w1 = Screen.PrimaryScreen.Bounds.Height
+        screenWidth = Screen.PrimaryScreen.Bounds.Width
+        screenHeight = Screen.PrimaryScreen.Bounds.Height
 
         ' Screen-to-form ratios, e.g. a 1920-pixel screen over a 640-pixel form gives 3, tripling
         ' the button width; products round back to Integer.
-        Dim WS As Double = CDbl(h1 / CDbl(w))
-        Dim hs As Double = CDbl(w1 / CDbl(s1))
+        Dim WS As Double = screenWidth / formWidth
+        Dim hs As Double = screenHeight / formHeight
         With Me.PictureBox1
             .Left -= .Width * (WS - 1)
             .Top -= .Height * (hs - 1)
