@@ -106,7 +106,7 @@ Public Class frmmultiSelect
                 Select Case e.KeyValue
                     ' Leaves the filter row and moves to the cell below. Marking the key handled
                     ' stops the grid's own handling of it.
-                    Case 40, 13  'Down Arrow Key and Enter Key
+                    Case Keys.Down, Keys.Enter
                         .PerformAction(UltraWinGrid.UltraGridAction.ToggleFilterRowOff)
                         .PerformAction(UltraWinGrid.UltraGridAction.BelowFromCell)
                         e.Handled = True

@@ -209,7 +209,7 @@ Public Class frmSearch
         ' and leave edit mode, so typing a filter and pressing Enter never returns a value.
         If grdSeaarch.DisplayLayout.Rows.FilterRow.Activated Then
             Select Case e.KeyValue
-                Case 40, 13
+                Case Keys.Down, Keys.Enter
 
                     grdSeaarch.PerformAction(UltraGridAction.BelowCell, False, False)
                     grdSeaarch.PerformAction(UltraGridAction.ExitEditMode, False, False)
