@@ -37,15 +37,15 @@ Public Class frmmultiSelect
             .Rows(0).Cells(0).Activate()
         End With
     End Sub
-    Private Sub frmSearch_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+    Private Sub frmMultiselect_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         grdSeaarch.PerformAction(UltraWinGrid.UltraGridAction.FirstRowInBlock, False, False)
     End Sub
-    Private Sub frmSearch_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+    Private Sub frmMultiselect_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         If Not e.KeyCode = Keys.Escape Then Exit Sub
         Me.Close()
     End Sub
 
-    Private Sub frmSearch_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmMultiselect_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         db.DB_CONNECT()
 
         ' Return values are reset on every load, so a dialog closed with Escape leaves an empty
@@ -145,7 +145,7 @@ Public Class frmmultiSelect
 
     End Sub
 
-    Private Sub frmSearch_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub frmMultiselect_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Every resize pins the form back to this fixed screen position.
         Me.Top = 100
         Me.Left = 300
