@@ -48,7 +48,7 @@ Public Class frmSelectOwner
                 li = TryCast(Me.lstOwners.SelectedItem, OwnerListItem)
 
                 ' Returns Nothing both for "(None)" and for no selection.
-                Return CType(If(li IsNot Nothing, li.Owner, Nothing), Owner)
+                Return If(li IsNot Nothing, li.Owner, Nothing)
             End If
         End Get
     End Property

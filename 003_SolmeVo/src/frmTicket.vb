@@ -22,7 +22,7 @@ Public Class frmTicket
         Load_items(0)
         Clear_Screen()
 
-        IsAlerts_Installed = IIf(Val(db.Get_Value_From_Table("select isnull(msqm_tran_slno,0) from med_seq_mast where msqm_tran_type='ALERTINST'")) <> 0, True, False)
+        IsAlerts_Installed = Val(db.Get_Value_From_Table("select isnull(msqm_tran_slno,0) from med_seq_mast where msqm_tran_type='ALERTINST'")) <> 0
 
     End Sub
 

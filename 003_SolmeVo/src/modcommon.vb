@@ -43,7 +43,7 @@ Module modcommon
         ExeFile = 0
         ' The flag value 2 selects the SOT_GST print profile; any other value, or no row, selects
         ' SOT.
-        Dim IsGSTEnabled As Boolean = IIf(Val(db.Get_Value_From_Table("select msqm_tran_slno from med_seq_mast where msqm_tran_type = 'GST_ENABLE'")) = 2, True, False)
+        Dim IsGSTEnabled As Boolean = Val(db.Get_Value_From_Table("select msqm_tran_slno from med_seq_mast where msqm_tran_type = 'GST_ENABLE'")) = 2
         str = db.Get_Value_From_Table("select MPP_PROFILE_ID from MED_PRINT_PROFILES WHERE mpp_profile_type ='" & IIf(IsGSTEnabled = True, "SOT_GST", "SOT") & "' AND MPP_COUNTER_CODE = '" & Replace(COUNTER_NAME, "'", "''") & "'")
 
         ' Val gives 0 for an empty result or a missing profile row, so the sub returns before
