@@ -137,11 +137,10 @@ Public Class classConnection
                     Using sdr As SqlDataReader = sqlcmd.ExecuteReader()
                         Dim dt As New DataTable
                         dt.Load(sdr)
-                        Dim dtTmp As DataTable = dt
                         conn.Close()
                         ' Closing the connection also closes the reader. Returning inside Using
                         ' disposes the command and leaves the retry loop.
-                        Return dtTmp
+                        Return dt
                     End Using
                 End Using
             Catch exSqlException As SqlException
