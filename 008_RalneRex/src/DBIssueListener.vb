@@ -324,8 +324,6 @@ Public Class DBIssueListener
                         database_lst.Add(dr("name").ToString.ToUpper)
                     End If
                 Next
-            Else
-                con.Close()
             End If
             If database_lst.Count > 0 Then
                 con.runCheckDB(False, database_lst, False)
