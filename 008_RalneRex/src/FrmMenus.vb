@@ -75,9 +75,6 @@ Public Class FrmMenus
             Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedSingle
 
             If System.IO.File.Exists(RPOSPath + "\Resources\Logos\Company_Logo.jpg") Then
-                If companyLogoImage IsNot Nothing Then
-                    companyLogoImage.Dispose()
-                End If
                 companyLogoImage = System.Drawing.Image.FromFile(RPOSPath + "\Resources\Logos\Company_Logo.jpg")
                 imgcompanylogo.Image = companyLogoImage
             End If
