@@ -8,7 +8,7 @@ Public Class FrmAuthorize
         Try
             ' A wrong password leaves the dialog open with Isauthorized still False.
             If e.KeyCode = Keys.Enter Then
-                If Txtpwd.Text = "SAB123" Then
+                If String.Equals(Txtpwd.Text, System.Configuration.ConfigurationManager.AppSettings("AuthorizePassword")) Then
                     Isauthorized = True
                     Me.Close()
 
@@ -37,7 +37,7 @@ Public Class FrmAuthorize
     Private Sub Txtpwd_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Txtpwd.KeyDown
         Try
             If e.KeyCode = Keys.Enter Then
-                If Txtpwd.Text = "GFTRESTORE" Then
+                If String.Equals(Txtpwd.Text, System.Configuration.ConfigurationManager.AppSettings("RestorePassword")) Then
                     Isauthorized = True
                     Me.Close()
 
