@@ -1242,7 +1242,7 @@ moveon1:
 
                     ' DateDiff by day counts calendar-day boundaries, so a file created at 23:50
                     ' is one day old at 00:10.
-                    If DateDiff(DateInterval.Day, CreationDate, Now) > Delete_days Then
+                    If Delete_days > 0 AndAlso DateDiff(DateInterval.Day, CreationDate, Now) > Delete_days Then
                         File.Delete(str.GetValue(i))
                     End If
                 Next
@@ -1500,7 +1500,7 @@ repeat:
                     Return False
                 End If
             Else
-                Return True
+                Return False
             End If
         End If
         Return True
@@ -2057,8 +2057,9 @@ repeat:
                     For Each childnode In xmlnodelist.Item(0).ChildNodes
                         If Trim(childnode.InnerText) <> "" Then
 
-                            cmd.CommandText = " Backup Database " & childnode.InnerText & " TO DISK = @disk"
+                            cmd.CommandText = " Backup Database @db TO DISK = @disk"
                             cmd.Parameters.Clear()
+                            cmd.Parameters.AddWithValue("@db", childnode.InnerText)
                             ' Path must end with "\". For database "pos" the file name looks like
                             ' "pos_SQL2016_express_652_Full_Backup_" plus the time stamp plus
                             ' "_PM.bak". hh is 12-hour, so tt is added to keep morning and evening
@@ -2651,14 +2652,13 @@ repeat:
         End Try
     End Function
     Public Function handleSqlException(ByVal ex As SqlClient.SqlException, ByRef count As Integer) As Boolean
-        ' The count limit applies only to error 2. With count starting at 0 it allows four retries
-        ' (counts 0 to 3). The pipe and network errors in the other clauses retry for as long as
-        ' isSqlServiceRunning returns True. count is the caller's Static counter passed ByRef, so
-        ' each caller resets it to 0 when it stops retrying.
-        If (count <= 3 AndAlso ex.Number = 2) OrElse _
+        ' The count limit applies to every clause. With count starting at 0 it allows four retries
+        ' (counts 0 to 3), while isSqlServiceRunning returns True. count is the caller's Static
+        ' counter passed ByRef, so each caller resets it to 0 when it stops retrying.
+        If count <= 3 AndAlso ((ex.Number = 2) OrElse _
             (ex.Number = 232) OrElse (ex.Number = 233) OrElse (ex.Number = 109) OrElse _
             (ex.Number = -1 AndAlso ex.Message.ToUpper.StartsWith("A NETWORK-RELATED OR")) OrElse _
-            (ex.Message.StartsWith("A severe error occurred")) Then
+            (ex.Message.StartsWith("A severe error occurred"))) Then
             ' isSqlServiceRunning may start or resume the SQL and Browser services and can wait
             ' for minutes. On a service timeout it ends the process, so deciding whether to retry
             ' can terminate the application.

@@ -166,6 +166,7 @@ Public Class TroubleShootDB
                     isAuthorizedUserAllowed = True
                 Else
                     isAuthorizedUserAllowed = False
+                    ModCommon.dbListener.isProcessing = False
                 End If
 
             End If
@@ -229,24 +230,30 @@ Public Class TroubleShootDB
                         ModCommon.masterCon.ExecuteQry("Alter database [" & Replace(checkDbName, "]", "]]") & "] set single_user WITH ROLLBACK IMMEDIATE", True)
 
                         Dim dt As DataTable
-                        ' With no_infomsgs and tableresults, any returned row is a finding. The
-                        ' rows are exported to a per-database xls and the whole run reports
-                        ' failure.
-                        dt = ModCommon.masterCon.GetDataTable("dbcc checkdb('" & Replace(checkDbName, "'", "''") & "') with no_infomsgs,tableresults")
-                        If Not dt Is Nothing Then
-                            If dt.Rows.Count > 0 Then
-                                _ugGrid.DataSource = dt
-                                Dim ugexcel As New Infragistics.Win.UltraWinGrid.ExcelExport.UltraGridExcelExporter()
-                                Dim wb As Infragistics.Excel.Workbook = ugexcel.Export(_ugGrid, ModCommon.AppPath & "\ADB_logs\ADB_RPOS_DB_Check_" & checkDbName & ".xls")
-                                e.Result = False
+                        Try
+                            ' With no_infomsgs and tableresults, any returned row is a finding. The
+                            ' rows are exported to a per-database xls and the whole run reports
+                            ' failure.
+                            dt = ModCommon.masterCon.GetDataTable("dbcc checkdb('" & Replace(checkDbName, "'", "''") & "') with no_infomsgs,tableresults")
+                            If Not dt Is Nothing Then
+                                If dt.Rows.Count > 0 Then
+                                    ' The grid belongs to the form's thread, so it is bound and exported there.
+                                    Me.Invoke(New MethodInvoker(Sub()
+                                                                    _ugGrid.DataSource = dt
+                                                                    Dim ugexcel As New Infragistics.Win.UltraWinGrid.ExcelExport.UltraGridExcelExporter()
+                                                                    Dim wb As Infragistics.Excel.Workbook = ugexcel.Export(_ugGrid, ModCommon.AppPath & "\ADB_logs\ADB_RPOS_DB_Check_" & checkDbName & ".xls")
+                                                                End Sub))
+                                    e.Result = False
+                                End If
                             End If
-                        End If
-                        ' Multi-user and online access are restored after every database, so later
-                        ' databases in the list are not blocked by an earlier one.
-                        ModCommon.WriteLog("setting to multi user state", False, "ADB_DBListener_log.txt")
-                        ModCommon.masterCon.ExecuteQry("Alter database [" & Replace(checkDbName, "]", "]]") & "] set multi_user", True)
-                        ModCommon.WriteLog("setting to online state", False, "ADB_DBListener_log.txt")
-                        ModCommon.masterCon.ExecuteQry("Alter database [" & Replace(checkDbName, "]", "]]") & "] set online", True)
+                        Finally
+                            ' Multi-user and online access are restored after every database, also
+                            ' when its check throws, so no database is left in single-user mode.
+                            ModCommon.WriteLog("setting to multi user state", False, "ADB_DBListener_log.txt")
+                            ModCommon.masterCon.ExecuteQry("Alter database [" & Replace(checkDbName, "]", "]]") & "] set multi_user", True)
+                            ModCommon.WriteLog("setting to online state", False, "ADB_DBListener_log.txt")
+                            ModCommon.masterCon.ExecuteQry("Alter database [" & Replace(checkDbName, "]", "]]") & "] set online", True)
+                        End Try
 
                     Next
                     ' Reset only after the whole non-empty list has been checked.

@@ -945,8 +945,8 @@ Public Class FrmMain
 
 
                 ' The flag is set only after the config and connection checks pass, so every
-                ' refusal above leaves it unchanged. FinalizeBackup and ErrorNotifier are what
-                ' clear it.
+                ' refusal above leaves it unchanged. FinalizeBackup, ErrorNotifier and TmrErr_Tick
+                ' are what clear it.
                 IsBackupInProgress = True
 
 
@@ -1383,7 +1383,7 @@ Public Class FrmMain
                 TmrProgress.Start()
                 For Each DBname In DBArray
                     FbLocation = CurrentPrimaryPath & DBname & "_" & SqlVersion & "_" & SQLEdition & "_" & product_version & "_Full_Backup_" & Now.ToString("dd_MMM_yyyy") & "_" & Now.ToString("hh_mm") & "_" & Now.ToString("tt") & ".BAK"
-                    Query = "Backup Database " & DBname & " TO DISK = '" & FbLocation & "'" & " with name= 'RAFB" & DBname & "'"
+                    Query = "Backup Database [" & Replace(DBname, "]", "]]") & "] TO DISK = '" & FbLocation & "'" & " with name= 'RAFB" & DBname & "'"
                     ' counter is the index this thread's object gets in ObjClsList, and
                     ' StatusUpdate uses that index to find it.
                     counter = ObjClsList.Count
@@ -1483,7 +1483,7 @@ Public Class FrmMain
 
                     If DBList.InnerText <> "" Then
                         DiffbkLocation = CurrentPrimaryPath & DBList.InnerText & "_" & SqlVersion & "_" & SQLEdition & "_" & product_version & "_Diff_Backup_" & Now.ToString("dd_MMM_yyyy") & "_" & Now.ToString("hh_mm") & "_" & Now.ToString("tt") & ".BAK"
-                        Query = "Backup Database " & DBList.InnerText & " TO DISK = '" & DiffbkLocation & "'" & _
+                        Query = "Backup Database [" & Replace(DBList.InnerText, "]", "]]") & "] TO DISK = '" & DiffbkLocation & "'" & _
                         " WITH DIFFERENTIAL"
                         Dim counter = ObjClsList.Count
                         Dim ObjDiffBackupThread As New ClsBackupThread(counter, Me)
@@ -1724,6 +1724,10 @@ Public Class FrmMain
                 ShowAlert("Attention!! Auto database backup failed.Please contact EvveVo 24x7 support immediately (or) refer log file " & AppPath & "\ADB.log", "Database Backup", True, True)
                 Exit Sub
             End If
+            ' The check above set the in-progress flag without starting a backup, so it is cleared
+            ' for the timers' next backup.
+            IsBackupInProgress = False
+            SetControlsInSchedule(True, "Backup")
             TmrErr.Enabled = False
             TmrFB.Enabled = True
             TmrDB.Enabled = True

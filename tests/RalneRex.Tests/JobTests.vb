@@ -59,17 +59,36 @@ Public Class JobTests
     <Fact>
     Public Sub FullThenDifferentialBackupWritesTheSetsAndTheLog()
         LoadConfig()
+        ' Databases whose names have a space, one in each list; keep days 0, which keeps every old file.
+        For Each db In {"databases:Shop Archive", "OtherDB:Shop Audit"}
+            masterCon.ExecuteQry("if not exists (select * from sys.databases where name = '" & db.Split(":"c)(1) & "') create database [" & db.Split(":"c)(1) & "]", True)
+            config_xml.SelectSingleNode("/dbbackup/" & db.Split(":"c)(0)).AppendChild(config_xml.CreateElement("db")).InnerText = db.Split(":"c)(1)
+        Next
+        config_xml.SelectSingleNode("/dbbackup/FullBackup/fullbackupoptions/DeleteDays").InnerText = "0"
+        Dim old = Path.Combine(Backups, "old.bak")
+        File.WriteAllText(old, "")
+        File.SetLastWriteTime(old, Now.AddDays(-3)) ' Mono takes a file's creation time from this
         Main.FullBackupScheduled(Now.ToString("hh_mm_tt"))
         Assert.True(PumpUntil(Function() Not IsBackupInProgress))
         Dim full = LastPrmFullBackupPath
-        Assert.Equal({"RPOS7", "RPOS7ACC", "master", "msdb"}, Directory.GetFiles(full, "*.bak", SearchOption.TopDirectoryOnly).Concat(Directory.GetFiles(full, "*.BAK")).Select(Function(f) Path.GetFileName(f).Split("_"c)(0)).Distinct().OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.Equal({"RPOS7", "RPOS7ACC", "Shop Archive", "Shop Audit", "master", "msdb"}, Directory.GetFiles(full, "*.bak", SearchOption.TopDirectoryOnly).Concat(Directory.GetFiles(full, "*.BAK")).Select(Function(f) Path.GetFileName(f).Split("_"c)(0)).Distinct().OrderBy(Function(n) n, StringComparer.Ordinal))
+        Assert.True(File.Exists(old))
         Assert.True(CheckLastFullBackup())
         Assert.Contains(full, Config())
+        ' Without the folder of the last full backup, differential backups have no base.
+        Directory.Move(full, full.TrimEnd("\"c) & "_moved")
+        Assert.False(CheckLastFullBackup())
+        Directory.Move(full.TrimEnd("\"c) & "_moved", full)
 
         Main.DiffrentialBackup()
         Assert.True(PumpUntil(Function() Not IsBackupInProgress))
-        Assert.Equal(2, Directory.GetFiles(LastDiffBackuppathPrimary, "*Diff_Backup*").Length)
+        Assert.Equal(3, Directory.GetFiles(LastDiffBackuppathPrimary, "*Diff_Backup*").Length)
         Assert.True(CheckLogEntry(Now, "TYPE", "Diff Backup"))
+
+        ' After a failed run the retry timer's passing check resumes the schedule, and the next backup may start.
+        Handler(Main, "TmrErr_Tick")
+        Main.TmrFB.Stop() : Main.TmrDB.Stop()
+        Assert.False(IsBackupInProgress)
     End Sub
 
     <Fact>
@@ -175,6 +194,20 @@ Public Class JobTests
         ' The check switched the running FrmMain's timers back on, not those of a form made on the worker thread.
         Assert.True(Main.TmrDBCheck.Enabled)
         Assert.Contains("Database auto fix done", SamPosts())
+        ' A check that throws after the switch to single-user mode still gives the database back to every user.
+        masterCon.ExecuteQry("create database Broken", True)
+        File.WriteAllText(Path.Combine(Sql.DataFolder, "broken.sqlite"), "not a database")
+        dbListener.isProcessing = True
+        Call New TroubleShootDB(0).runCheckDB(False, New List(Of String) From {"Broken"})
+        Assert.True(PumpUntil(Function() Not dbListener.isProcessing))
+        Assert.Equal("MULTI_USER", masterCon.GetValueFromTbl("select DATABASEPROPERTYEX('Broken', 'UserAccess')", True))
+        ' A silent run whose sign-in is closed unanswered frees the listener for the next report.
+        dbListener.isProcessing = True
+        Using closer As New System.Windows.Forms.Timer With {.Interval = 200, .Enabled = True}
+            AddHandler closer.Tick, Sub() RalneRex.My.MyProject.Forms.FrmAuthorize.Close()
+            t.runCheckDB(True, Nothing, True)
+        End Using
+        Assert.False(dbListener.isProcessing)
         ' A description with < or & still makes well-formed meta data, which the server takes.
         Assert.NotEqual("", postToSAM("Page (1:9) <RPOS7> & RPOS7ACC", "157", "T4", False))
     End Sub
