@@ -303,7 +303,7 @@ Public Class frmAppointment
             ' The current line item is excluded so that rebooking it does not clash with itself.
             ' Dates are concatenated as text in the current culture's format, so the database must
             ' read that same format.
-            _drTable = .GET_TABLE("SELECT COUNT(*) CNT FROM tblTicket_dtl WHERE ttd_Emp_fk =" & empFK & " and ((ttd_App_Begin_Time ='" & StartTime & "')  or (ttd_App_Begin_Time > '" & StartTime & "' AND ttd_App_Begin_Time < '" & EndTime & "') or (ttd_App_END_Time > '" & StartTime & "' AND ttd_App_END_Time < '" & EndTime & "')) AND ttd_Pk <>" & Customer_Appointment._Lineitem_PK)
+            _drTable = .GET_TABLE("SELECT COUNT(*) CNT FROM tblTicket_dtl WHERE ttd_Emp_fk =" & empFK & " and ((ttd_App_Begin_Time ='" & StartTime & "')  or (ttd_App_Begin_Time > '" & StartTime & "' AND ttd_App_Begin_Time < '" & EndTime & "') or (ttd_App_END_Time > '" & StartTime & "' AND ttd_App_END_Time < '" & EndTime & "') or ('" & StartTime & "' > ttd_App_Begin_Time AND '" & StartTime & "' < ttd_App_END_Time)) AND ttd_Pk <>" & Customer_Appointment._Lineitem_PK)
 
 
             For Each _drRow In _drTable.Rows
@@ -315,12 +315,12 @@ Public Class frmAppointment
         End With
         'put a check from the live table.
         _drTable = db.GET_TABLE("SELECT COUNT(*) CNT FROM tblAppointments WHERE ta_App_Employee_Fk =" & empFK & " and " & _
-                                    "((ta_App_From_Time ='" & StartTime & "') or ('" & StartTime & "' between ta_App_From_Time and ta_App_To_Time) or  (ta_App_From_Time > '" & StartTime & "' AND ta_App_From_Time < '" & EndTime & "') or " & _
+                                    "((ta_App_From_Time ='" & StartTime & "') or ('" & StartTime & "' > ta_App_From_Time and '" & StartTime & "' < ta_App_To_Time) or  (ta_App_From_Time > '" & StartTime & "' AND ta_App_From_Time < '" & EndTime & "') or " & _
                                     "(ta_App_To_Time > '" & StartTime & "' AND ta_App_To_Time < '" & EndTime & "')) and ta_App_status <> 'Cancel' " & IIf(App_Task_Pk > 0, " and ta_ticket_fk<>" & App_Task_Pk, " "))
 
         ' The query above ignores cancelled appointments. When App_Task_Pk is positive, it also
         ' ignores that ticket's appointments. It also catches a start that falls inside an
-        ' existing appointment.
+        ' existing appointment, but not one at the moment an appointment ends.
         For Each _drRow In _drTable.Rows
             If _drRow("cnt") <> 0 Then
                 Return True

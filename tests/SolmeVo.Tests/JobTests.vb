@@ -79,6 +79,10 @@ Public Class JobTests
     <Fact>
     Public Sub BookATicket()
         Dim workWeek As DateRange = Nothing
+        Dim overlaps As Boolean() = Nothing
+        ' Another ticket's appointment of Anna's, 12:30 to 13:00.
+        Q("INSERT INTO tblAppointments (ta_Ticket_Fk, ta_App_Employee_Fk, ta_App_Res_Fk, ta_App_date, ta_App_From_Time, ta_App_Duration, ta_App_To_Time, ta_App_Description, ta_App_Type, ta_App_Status) " &
+          $"VALUES (9, 1, 0, '{Canon(day)}', '{Canon(day.AddHours(12.5))}', 30, '{Canon(day.AddHours(13))}', 'Tkt:9', 'T', 'Pending')")
         Using t As New frmTicket
             t.Show()
             t.grdGroup.ActiveRow = t.grdGroup.Rows(0)
@@ -92,6 +96,7 @@ Public Class JobTests
             Assert.Equal({"Massage", "Haircut", "Hair colour"}, t.grdCart.Rows.Cast(Of UltraGridRow).Select(Function(r) r.Cells("Description").Text))
 
             ' Massage at 10:00, Haircut at 11:00; Hair colour at 11:15 overlaps the haircut and is refused, 11:30 is taken.
+            ' Then 10:15-10:30 lies within the massage, and 13:00-14:00 starts as the other ticket's appointment ends.
             dlg.Answer(Dialogs.Use(Of frmAppointment)(Sub(a)
                                                           workWeek = a.UltraCalendarInfo1.SelectedDateRanges(0)
                                                           BookAt(day.AddHours(10))(a)
@@ -99,8 +104,12 @@ Public Class JobTests
             DoubleClick(t, 0, "Employee")
             dlg.Answer(BookAt(day.AddHours(11)), Dialogs.Press("Yes"))
             DoubleClick(t, 1, "Employee")
-            dlg.Answer(BookAt(day.AddHours(11.25), day.AddHours(11.5)), Dialogs.Press("OK"), Dialogs.Press("Yes"))
+            dlg.Answer(Dialogs.Use(Of frmAppointment)(Sub(a)
+                                                          overlaps = {a.Find_forOverlap(day.AddHours(10.25), day.AddHours(10.5), 1), a.Find_forOverlap(day.AddHours(13), day.AddHours(14), 1)}
+                                                          BookAt(day.AddHours(11.25), day.AddHours(11.5))(a)
+                                                      End Sub), Dialogs.Press("OK"), Dialogs.Press("Yes"))
             DoubleClick(t, 2, "Employee")
+            Assert.Equal({True, False}, overlaps)
             Assert.Contains("Access denied! since appointment overlap", dlg.Messages)
             Assert.Equal(3, CInt(Q("SELECT COUNT(*) FROM tblTicket_dtl WHERE ttd_Ticket_Fk = 0 AND ttd_Counter = 'C1'")))
 
