@@ -109,14 +109,14 @@ Partial Public Class FilterEditorForm
                         _cmbOperator.SelectedIndex = _cmbOperator.FindStringExact(val(0))
                         _rbtnSingle.Checked = True
                     Case "2" 'date
-                        ' One date match means a single comparison. Otherwise the first two
-                        ' matches are taken as the range ends.
+                        ' One date match means a single comparison. With two or more, the first two
+                        ' matches are taken as the range ends; with none, no box is filled.
                         Dim d As MatchCollection = _rx3.Matches(filterstr)
                         If d.Count = 1 Then
                             _txtValue.Text = d(0).Value
                             _cmbOperator.SelectedIndex = _cmbOperator.FindStringExact(val(0))
                             _rbtnSingle.Checked = True
-                        Else
+                        ElseIf d.Count > 1 Then
                             _txtFrom.Text = d(0).Value
                             _txtTo.Text = d(1).Value
                             _rbtnInterval.Checked = True
@@ -432,13 +432,13 @@ Partial Public Class FilterEditorForm
     Private Sub _dtPicker_CloseUp(sender As Object, e As System.EventArgs) Handles _dtPicker1.CloseUp, _dtPicker2.CloseUp, _dtPicker3.CloseUp
         If sender Is _dtPicker1 Then
             _dtPicker1.Visible = False
-            _txtValue.Text = _dtPicker1.Value.ToString("dd-MMM-yyyy")
+            _txtValue.Text = _dtPicker1.Value.ToString("dd-MMM-yyyy", DateTimeFormatInfo.InvariantInfo)
         ElseIf sender Is _dtPicker2 Then
             _dtPicker2.Visible = False
-            _txtFrom.Text = _dtPicker2.Value.ToString("dd-MMM-yyyy")
+            _txtFrom.Text = _dtPicker2.Value.ToString("dd-MMM-yyyy", DateTimeFormatInfo.InvariantInfo)
         ElseIf sender Is _dtPicker3 Then
             _dtPicker3.Visible = False
-            _txtTo.Text = _dtPicker3.Value.ToString("dd-MMM-yyyy")
+            _txtTo.Text = _dtPicker3.Value.ToString("dd-MMM-yyyy", DateTimeFormatInfo.InvariantInfo)
         End If
 
     End Sub

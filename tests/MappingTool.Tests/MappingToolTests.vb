@@ -54,6 +54,30 @@ Public Class MappingToolTests
     End Sub
 
     <Fact>
+    Public Sub DatePickedInTheEditorReadsBackUnderAnyCulture()
+        Dim f = Field("Order_Date", "Orders", "[Placed]", "2", "GreaterThan 2020-01-01")
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        Try
+            Using ed As New FilterEditorForm()
+                ' A saved date not in the pickers' form fills no box.
+                ed.QueryField = f
+                Dim op = Ctl(Of ComboBox)(ed, "_cmbOperator")
+                op.SelectedIndex = op.FindStringExact("GreaterThan")
+                Ctl(Of DateTimePicker)(ed, "_dtPicker1").Value = New Date(2026, 12, 15)
+                GetType(FilterEditorForm).GetMethod("_dtPicker_CloseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ed, {Ctl(Of DateTimePicker)(ed, "_dtPicker1"), EventArgs.Empty})
+                f.Filter = ed.Value
+            End Using
+            Using ed As New FilterEditorForm()
+                ed.QueryField = f
+                Assert.Equal("15-Dec-2026", Ctl(Of TextBox)(ed, "_txtValue").Text)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClearingBothIntervalBoundsClearsTheFilter()
         Dim f = Field("Qty", "Orders", "[Qty]", "0", "BETWEEN 1 AND 5")
         Assert.Equal("Orders.[Qty] BETWEEN 1 AND 5", f.GetFilterExpression())
