@@ -140,7 +140,7 @@ Public Class clsSQLExcelAdapter
                             insertqry = insertqry & "'" & Replace(CStr(dat), "'", "''") & "',"
                         Else
                             If InStr((Wrksht.Rows(c).Cells(d).Value).ToString, "&") <> 0 Or InStr((Wrksht.Rows(c).Cells(d).Value).ToString, "'") <> 0 Then
-                                insertqry = insertqry & "'" & Replace((Wrksht.Rows(c).Cells(d).Value).ToString, "'", "`") & "'" & ","
+                                insertqry = insertqry & "N'" & Replace((Wrksht.Rows(c).Cells(d).Value).ToString, "'", "''") & "'" & ","
                             Else
                                 insertqry = insertqry & "N'" & (Wrksht.Rows(c).Cells(d).Value).ToString & "'" & ","
                             End If

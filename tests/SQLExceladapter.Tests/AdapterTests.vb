@@ -63,11 +63,11 @@ Public Class AdapterTests
         Assert.Contains("The NoSuchSheet sheet is not available in the excel file", LastLog())
     End Sub
 
-    ''' <summary>A sheet whose only used column is A (lastCol = 0) once made "Create table t ( ,tmp_rowid int)".</summary>
+    ''' <summary>A sheet whose only used column is A (lastCol = 0) once made "Create table t ( ,tmp_rowid int)". Names keep their quotes and accents.</summary>
     <Fact>
     Public Sub OneColumnSheetBecomesATable()
-        Assert.True(adapter.ExportExceltoSQL("tmp_names", Book("names.xlsx", "Names", {"Name"}, {"Ann"}, {"Bob"}), "Names"))
-        Assert.Equal({"Ann|1", "Bob|2"}, Rows("SELECT * FROM tmp_names ORDER BY tmp_rowid"))
+        Assert.True(adapter.ExportExceltoSQL("tmp_names", Book("names.xlsx", "Names", {"Name"}, {"Ann"}, {"O'Brien & Søn"}), "Names"))
+        Assert.Equal({"Ann|1", "O'Brien & Søn|2"}, Rows("SELECT * FROM tmp_names ORDER BY tmp_rowid"))
     End Sub
 
     Private Function Book(name As String, sheet As String, ParamArray rows As Object()()) As String
