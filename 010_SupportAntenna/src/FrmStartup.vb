@@ -1051,6 +1051,7 @@ Public Class FrmStartup
                 For Each dr As DataRow In dt.Rows
                     If IsDBNull(dr.Item("PDS_DATA")) Then
                         mySqlConn.ExecuteQry("update POST_DATA_TO_SERVER set PDS_STATUS='F',PDS_REMARKS='Meta data missing' where PDS_ID=" & dr.Item("PDS_ID"))
+                        Continue For
                     End If
 
                     Dim purupose As String = dr.Item("PDS_PURPOSE")
@@ -1173,6 +1174,7 @@ Public Class FrmStartup
             ' The return value is captured before strRes is cleared.
             WRequest_json = strRes
             request = Nothing
+            If response IsNot Nothing Then response.Close()
             response = Nothing
             strRes = Nothing
             ascii = Nothing
