@@ -68,13 +68,6 @@ Friend Module Env
         Return String.Join(vbLf, Directory.GetFiles(Web.StateDir, "post-*.xml", SearchOption.AllDirectories).Select(Function(f) File.ReadAllText(f)))
     End Function
 
-    Friend Function Port() As Integer
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-    End Function
-
     ' Lets the form's Invoke calls and timers run until done() holds or the time is up.
     Friend Function PumpUntil(ByVal done As Func(Of Boolean), Optional ByVal seconds As Integer = 60) As Boolean
         Dim till = Now.AddSeconds(seconds)

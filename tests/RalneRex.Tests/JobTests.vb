@@ -60,9 +60,9 @@ Public Class JobTests
     Public Sub FullThenDifferentialBackupWritesTheSetsAndTheLog()
         LoadConfig()
         ' Databases whose names have a space, one in each list; keep days 0, which keeps every old file.
-        For Each db In {"databases:Shop Archive", "OtherDB:Shop Audit"}
-            masterCon.ExecuteQry("if not exists (select * from sys.databases where name = '" & db.Split(":"c)(1) & "') create database [" & db.Split(":"c)(1) & "]", True)
-            config_xml.SelectSingleNode("/dbbackup/" & db.Split(":"c)(0)).AppendChild(config_xml.CreateElement("db")).InnerText = db.Split(":"c)(1)
+        For Each db In {(List:="databases", Name:="Shop Archive"), (List:="OtherDB", Name:="Shop Audit")}
+            masterCon.ExecuteQry("if not exists (select * from sys.databases where name = '" & db.Name & "') create database [" & db.Name & "]", True)
+            config_xml.SelectSingleNode("/dbbackup/" & db.List).AppendChild(config_xml.CreateElement("db")).InnerText = db.Name
         Next
         config_xml.SelectSingleNode("/dbbackup/FullBackup/fullbackupoptions/DeleteDays").InnerText = "0"
         Dim old = Path.Combine(Backups, "old.bak")
@@ -179,7 +179,7 @@ Public Class JobTests
     <Fact>
     Public Sub HealthCheckRecordsSuspectPagesAndChecksTheDatabase()
         LoadConfig()
-        If dbListener Is Nothing Then dbListener = New DBIssueListener(Port())
+        If dbListener Is Nothing Then dbListener = New DBIssueListener(TcpPorts.Free())
         Dim dbid As Integer = msdbCon.GetValueFromTbl("select database_id from sys.databases where name = 'RPOS7'", True)
         msdbCon.ExecuteQry("delete from data_issue", True)
         msdbCon.ExecuteQry("insert into suspect_pages (database_id, file_id, page_id, event_type, error_count, last_update_date) values (" & dbid & ", 1, 9, 1, 1, getdate())", True)
@@ -214,7 +214,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub ListenerAnswersAMalformedRequestAndKeepsRunning()
-        Dim port = Env.Port()
+        Dim port = TcpPorts.Free()
         Dim l As New DBIssueListener(port)
         Dim t = Threading.Tasks.Task.Run(Function() l.beginGettingIncomingRequests())
         Dim answer = New Net.WebClient().DownloadString("http://localhost:" & port & "/?dbname=RPOS7&source=POS")
@@ -224,7 +224,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub ListenerAnswersATextErrorNumber()
-        Dim port = Env.Port()
+        Dim port = TcpPorts.Free()
         Dim l As New DBIssueListener(port)
         Dim t = Threading.Tasks.Task.Run(Function() l.beginGettingIncomingRequests())
         Dim req = Net.WebRequest.Create("http://localhost:" & port & "/?dbname=RPOS7&error=unknown&error_desc=timeout&source=POS")
@@ -238,7 +238,7 @@ Public Class JobTests
     <Fact>
     Public Sub ListenerTakesTheNextRequestAfterASuspectReportOnHealthyDatabases()
         LoadConfig()
-        Dim port = Env.Port()
+        Dim port = TcpPorts.Free()
         Dim l As New DBIssueListener(port)
         Dim t = Threading.Tasks.Task.Run(Function() l.beginGettingIncomingRequests())
         Assert.Contains("<status>success</status>", New Net.WebClient().DownloadString("http://localhost:" & port & "/?dbname=RPOS7&error=3420&error_desc=suspect&source=POS"))
