@@ -864,6 +864,8 @@ Public Class FrmMain
                             End If
                             ' setting next timer triggering FB based on FB_Sch1
                             RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch1.ToString(timeformat)).AddDays(1)
+                        Else
+                            RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch1.ToString(timeformat))
                         End If
                     ElseIf FB_S2Enabled Then
                         If FB_Sch2 <= Now.ToString("hh:mm:ss tt") Then
@@ -873,6 +875,8 @@ Public Class FrmMain
                                 FullBackupScheduled(Now.ToString("hh:mm:ss tt")) 'for GONE-1942
                             End If
                             RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch2.ToString(timeformat)).AddDays(1)
+                        Else
+                            RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch2.ToString(timeformat))
                         End If
                     End If
                     TmrFB.Interval = FBDelay
@@ -898,11 +902,13 @@ Public Class FrmMain
                     TmrFB.Start()
 
                 End If
-                'set next time to check the database
-                If Date.Compare(Now.ToString(dateformat) & FB_Sch2.ToString(timeformat), Now) < 0 Then
-                    RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch1.ToString(timeformat)).AddDays(1)
-                Else
-                    RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch2.ToString(timeformat))
+                'set next time to check the database; scheduled full backups set their own slot above
+                If Not FullBackupEnabled Then
+                    If Date.Compare(Now.ToString(dateformat) & FB_Sch2.ToString(timeformat), Now) < 0 Then
+                        RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch1.ToString(timeformat)).AddDays(1)
+                    Else
+                        RaiseFBon = CDate(Now.ToString(dateformat) & FB_Sch2.ToString(timeformat))
+                    End If
                 End If
                 ' Database checks fall due every CheckDatabaseInterval hours (4 in the default
                 ' config). TmrDBCheck only polls for this time.

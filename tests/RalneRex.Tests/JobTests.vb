@@ -89,6 +89,15 @@ Public Class JobTests
         Handler(Main, "TmrErr_Tick")
         Main.TmrFB.Stop() : Main.TmrDB.Stop()
         Assert.False(IsBackupInProgress)
+
+        ' With only schedule 1 on (11:59 PM, before it), the start sets the next full backup at it, not at the disabled schedule 2.
+        With config_xml.SelectSingleNode("/dbbackup/FullBackup")
+            .SelectSingleNode("Enabled").InnerText = "True" : .SelectSingleNode("S1Enabled").InnerText = "True"
+            .SelectSingleNode("fullbackupoptions/Schedule1").InnerText = "11:59 PM" : .SelectSingleNode("fullbackupoptions/Schedule2").InnerText = "12:00 AM"
+        End With
+        Main.SetConfigAndTimers()
+        Main.TmrFB.Stop() : Main.TmrDB.Stop() : Main.TmrDBCheck.Stop()
+        Assert.Equal(Today.AddMinutes(23 * 60 + 59), RaiseFBon)
     End Sub
 
     <Fact>
